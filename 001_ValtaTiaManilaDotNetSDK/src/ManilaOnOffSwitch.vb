@@ -9,6 +9,7 @@ Public Class ManilaOnOffSwitch
     Inherits Control
     Private Image As Image
     Public Sub New()
+        InitializeComponent()
         If Common.ScreenIsVGA Then
             Image = My.Resources.ImagesOnOffSwitch.btn_Enabled_Off
         Else

@@ -148,6 +148,23 @@ Public Class ManilaPanelButtonItem
     Private Pos As Rectangle
     Private BtnImage As Image
     ''' <summary>
+    ''' Draws the separator, the row's Text on the left and the button, ButtonSize large, centred
+    ''' vertically at the right edge with ButtonText in its Font and ForeColor. Pos takes the
+    ''' button's place, so that taps reach it.
+    ''' </summary>
+    Public Sub Render(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal param1 As Boolean) Implements KListControl.IKListItem.Render
+        If BtnImage Is Nothing Then BtnImage = My.Resources.ImagesButton.ses_btn_retry_nor
+        If _SS Then g.DrawLine(New Pen(_SC), 0, bounds.Y, Par.Width, bounds.Y)
+        Dim margin As Integer = If(Common.ScreenIsVGA, 10, 5)
+        Pos = New Rectangle(bounds.Right - margin - Btn.Width, bounds.Y + (bounds.Height - Btn.Height) \ 2, Btn.Width, Btn.Height)
+        g.DrawImage(BtnImage, Pos, New Rectangle(0, 0, BtnImage.Width, BtnImage.Height), GraphicsUnit.Pixel)
+        Dim f As Font = If(fnt, Common.GetButtonsManilaFont(9))
+        Dim s As SizeF = g.MeasureString(_Text, f)
+        g.DrawString(_Text, f, New SolidBrush(BtnCol), Pos.X + (Pos.Width - s.Width) / 2, Pos.Y + (Pos.Height - s.Height) / 2)
+        s = g.MeasureString(TXT, f)
+        g.DrawString(TXT, f, New SolidBrush(Color.Black), margin, bounds.Y + (bounds.Height - s.Height) / 2)
+    End Sub
+    ''' <summary>
     ''' A press inside Pos shows the pressed image and stops the list from scrolling. Anywhere else
     ''' the press scrolls.
     ''' </summary>

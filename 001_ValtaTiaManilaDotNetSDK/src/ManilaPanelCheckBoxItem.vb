@@ -31,6 +31,19 @@ Public Class ManilaPanelCheckBoxItem
     Private Switch As Size
     Private SwitchImage As Image
 
+    ''' <summary>
+    ''' A new row is enabled and unchecked, showing the unchecked box, whose size Switch takes.
+    ''' </summary>
+    Public Sub New()
+        _enabled = True
+        If Common.ScreenIsVGA Then
+            SwitchImage = My.Resources.ImagesCheckBox.CS_UnChked
+        Else
+            SwitchImage = My.Resources.ImagesCheckBox.CS_UnChked_qvga
+        End If
+        Switch = SwitchImage.Size
+    End Sub
+
     Private diff As Integer
     Private diff2 As Integer
 

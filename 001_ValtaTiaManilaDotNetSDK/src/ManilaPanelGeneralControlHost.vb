@@ -27,7 +27,7 @@ Public Class ManilaPanelGeneralControlHost
             Par = value
             ' alr makes the Controls.Add run only the first time a non-Nothing parent is assigned.
             If value IsNot Nothing And alr = False Then
-                CType(value, Control).Controls.Add(Switch())
+                CType(value, Control).Controls.Add(HostedControl)
                 alr = True
             End If
         End Set

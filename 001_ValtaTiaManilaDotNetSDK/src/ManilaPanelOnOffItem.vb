@@ -68,6 +68,15 @@ Public Class ManilaPanelOnOffItem
     Dim diff As Integer
     Dim diff2 As Integer
     Dim Switch As Size
+
+    ''' <summary>
+    ''' A new row is enabled and shows the switch of its starting status, whose size Switch takes.
+    ''' </summary>
+    Public Sub New()
+        _enabled = True
+        SetStatusCore(ret)
+        Switch = SwitchImage.Size
+    End Sub
     Private Fy As Integer
     Public Sub Render(ByVal g As System.Drawing.Graphics, ByVal bounds As System.Drawing.Rectangle, ByVal param1 As Boolean) Implements KListControl.IKListItem.Render
 

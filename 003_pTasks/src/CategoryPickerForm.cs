@@ -43,7 +43,7 @@ public sealed class CategoryPickerForm : Form
 
         foreach (string category in sortedCategories)
             if (category == string.Empty)
-                CreateCheckbox(State.GuiText.NoCategory).Checked = updatableList.Contains(category);
+                CreateCheckbox(State.GuiText.UncategorisedText).Checked = updatableList.Contains(category);
             else
                 CreateCheckbox(category);
 
@@ -134,7 +134,7 @@ public sealed class CategoryPickerForm : Form
 
         foreach (ManilaPanelCheckBoxItem item in checkBoxItems)
             if (item.Checked)
-                if (item.MainText == State.GuiText.NoCategory)
+                if (item.MainText == State.GuiText.UncategorisedText)
                     selectedCategories.Add(string.Empty);
                 else
                     selectedCategories.Add(item.MainText);

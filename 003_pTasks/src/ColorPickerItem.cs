@@ -2,7 +2,7 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 using ValtaTia.ManilaDotNetSDK;
-using ValtaTia.ManilaDotNetSDK.KListControl;
+using static ValtaTia.ManilaDotNetSDK.KListControl;
 
 /// <summary>
 /// Row that shows a colour swatch button and opens a colour picker on tap.

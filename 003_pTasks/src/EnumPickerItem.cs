@@ -1,7 +1,7 @@
 using System;
 using System.Drawing;
 using ValtaTia.ManilaDotNetSDK;
-using ValtaTia.ManilaDotNetSDK.KListControl;
+using static ValtaTia.ManilaDotNetSDK.KListControl;
 
 /// <summary>
 /// Row that shows an enum value as a button on the right and opens a picker on tap; Options lists

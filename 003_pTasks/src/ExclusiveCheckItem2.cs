@@ -1,5 +1,5 @@
 using ValtaTia.ManilaDotNetSDK;
-using ValtaTia.ManilaDotNetSDK.KListControl;
+using static ValtaTia.ManilaDotNetSDK.KListControl;
 
 /// <summary>
 /// Check box that acts like a radio button: within one GroupKey list, rows sharing a GroupId keep
@@ -15,7 +15,7 @@ public sealed class ExclusiveCheckItem2 : ManilaPanelCheckBoxItem, IKListItem, I
         if (this.Checked)
         {
             // Checking this row clears every other exclusive row in the same group.
-            foreach (SettingNode bf in pTasks.State.SettingsTree.wi[this.GetSetting().GroupKey])
+            foreach (SettingNode bf in pTasks.State.SettingsTree.entriesByCategory[this.GetSetting().GroupKey])
             {
                 if (bf.GroupId == this.GetSetting().GroupId)
                 {
@@ -30,7 +30,7 @@ public sealed class ExclusiveCheckItem2 : ManilaPanelCheckBoxItem, IKListItem, I
         else
         {
             var oneOn = false;
-            foreach (SettingNode bf in pTasks.State.SettingsTree.wi[this.GetSetting().GroupKey])
+            foreach (SettingNode bf in pTasks.State.SettingsTree.entriesByCategory[this.GetSetting().GroupKey])
             {
                 // The cast assumes every row in the group is an ExclusiveCheckItem2.
                 if (bf.GroupId == this.GetSetting().GroupId && ((ExclusiveCheckItem2)bf.Control).Checked)

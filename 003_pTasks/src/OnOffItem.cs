@@ -1,5 +1,5 @@
 using ValtaTia.ManilaDotNetSDK;
-using ValtaTia.ManilaDotNetSDK.KListControl;
+using static ValtaTia.ManilaDotNetSDK.KListControl;
 
 public sealed class OnOffItem : ManilaPanelOnOffItem, IKListItem, ISettingAccessor
 {

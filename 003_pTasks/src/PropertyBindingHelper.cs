@@ -198,14 +198,14 @@ public static class PropertyBindingHelper
     switch (row.Kind) {
     // On/off settings that share a group id become mutually exclusive check items instead of
     // switches.
-    case BindingKind.OnOffLabeled:
+    case BindingKind.Boolean:
       if (string.IsNullOrEmpty (row.GroupId))
         AddOnOffItem (row, yIndex, kListControl, rows);
       else
         AddExclusiveCheckItem (row, yIndex, kListControl, rows);
       break;
 
-    case BindingKind.Numeric:
+    case BindingKind.Integer:
       AddCounterItem (row, yIndex, kListControl, rows);
       break;
 
@@ -214,7 +214,7 @@ public static class PropertyBindingHelper
       break;
 
     // Integer values are always edited as colours. Kinds not listed here add no row.
-    case BindingKind.IntegerValue:
+    case BindingKind.Color:
       AddColorItem (row, yIndex, kListControl, rows);
       break;
       }

@@ -1,6 +1,6 @@
 using System.Drawing;
 using ValtaTia.ManilaDotNetSDK;
-using ValtaTia.ManilaDotNetSDK.KListControl;
+using static ValtaTia.ManilaDotNetSDK.KListControl;
 
 /// <summary>
 /// Non-interactive section title row drawn as a grey band with white bold text.

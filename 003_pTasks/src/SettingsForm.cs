@@ -92,10 +92,10 @@ public sealed class SettingsForm : Form
         kListControl1.Clear();
         kListControl1.BackColor = Color.LightGray;
         y = 0;
-        foreach (string category in State.SettingsTree.CategoryTreeValidTasks.Keys)
+        foreach (string category in State.SettingsTree.entriesByCategory.Keys)
         {
             bool exitFunc = false;
-            foreach (SettingNode t in State.SettingsTree.CategoryTreeValidTasks[category])
+            foreach (SettingNode t in State.SettingsTree.entriesByCategory[category])
             {
                 // A category gets a separator only if it has at least one node whose name matches
                 // the filter string used below.
@@ -108,7 +108,7 @@ public sealed class SettingsForm : Form
 
             if (exitFunc) { PropertyBindingHelper.AddSeparator(category, y++, kListControl1); }
 
-            foreach (SettingNode task in State.SettingsTree.CategoryTreeValidTasks[category])
+            foreach (SettingNode task in State.SettingsTree.entriesByCategory[category])
             {
                 if (task.Name == StringTable.GetString(843170901))
                 {

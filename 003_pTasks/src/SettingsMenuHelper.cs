@@ -25,7 +25,7 @@ using System.Windows.Forms;
 		public static void ApplyMenuSelection(object sender, string branch)
 		{
 			string text = ((MenuItem)sender).Text;
-			foreach (SettingNode setting in pTasks.State.SettingsTree.wi[branch])
+			foreach (SettingNode setting in pTasks.State.SettingsTree.entriesByCategory[branch])
 			{
 				if (UiTranslator.TranslateText(setting.Title) == text) { PropertyBindingHelper.SetMemberValue(setting, true); }
 				else { PropertyBindingHelper.SetMemberValue(setting, false); }

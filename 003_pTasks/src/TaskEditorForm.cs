@@ -24,7 +24,7 @@ public sealed class TaskEditorForm : Form
         InitializeForm();
         ManilaHeader1.Text = State.GuiText.ENTER_TASK;
         UiTranslator.TranslateForm(this);
-        ManilaButton2.Text = State.GuiText.PRIORITY_NORMAL;
+        ManilaButton2.Text = State.GuiText.MediumImportanceText;
         // IsDateComboPopulated is still false here, so setting the due picker to EmptyDate below
         // does not fire the 9 am alarm sync in dpDueDate_ValueChanged.
         dpStartDate.Enabled = CheckBoxAlarmOn.Checked
@@ -655,7 +655,7 @@ public sealed class TaskEditorForm : Form
         if (ManilaNewTextBox1.Text == string.Empty)
         {
             MessageBoxes.ShowMessageBox(State.GuiText.Subject, "Task" + State.GuiText.IsMissing,
-                State.GuiText.OK);
+                State.GuiText.OkButtonText);
             isRecordValid = false;
         }
         // EmptyDate means "no date", so the order check runs only when both dates are set. Only
@@ -668,7 +668,7 @@ public sealed class TaskEditorForm : Form
             if (warnDate.Date > dpDueDate.Value.Date)
             {
                 MessageBoxes.ShowMessageBox(State.GuiText.DueDateOnTask, "Task" + State.GuiText.HasAnError,
-                State.GuiText.OK);
+                State.GuiText.OkButtonText);
                 isRecordValid = false;
             }
         }
@@ -683,8 +683,8 @@ public sealed class TaskEditorForm : Form
     {
         ManilaMessageBoxHelper.Result result = MessageBoxes.ShowMessageBox(State.GuiText.SaveTask,
                                     "Task" + State.GuiText.HasHasChanged,
-                                    State.GuiText.Yes,
-                                    State.GuiText.No);
+                                    State.GuiText.YesButtonText,
+                                    State.GuiText.NoButtonText);
 
         // Button1 is the first button, Yes. Any other result counts as No.
         return (result == ManilaMessageBoxHelper.Result.Button1) ? true : false;
@@ -833,11 +833,11 @@ public sealed class TaskEditorForm : Form
     /// <returns></returns>
     public Importance GetSelectedImportance()
     {
-        if (ManilaButton2.Text == State.GuiText.PRIORITY_LOW)
+        if (ManilaButton2.Text == State.GuiText.LowImportanceText)
         {
             return Importance.Low;
         }
-        if (ManilaButton2.Text == State.GuiText.PRIORITY_NORMAL)
+        if (ManilaButton2.Text == State.GuiText.MediumImportanceText)
         {
             return Importance.Normal;
         }
@@ -851,7 +851,7 @@ public sealed class TaskEditorForm : Form
     /// </summary>
     public string GetCategories()
     {
-        if (ManilaButton3.Text == State.GuiText.NONE)
+        if (ManilaButton3.Text == State.GuiText.NoneText)
         {
             return string.Empty;
         }
@@ -864,7 +864,7 @@ public sealed class TaskEditorForm : Form
     /// <param name="ComboBoxItem"></param>
     public void SetCategories(string ComboBoxItem)
     {
-        ManilaButton3.Text = ComboBoxItem == string.Empty ? State.GuiText.NONE : ComboBoxItem;
+        ManilaButton3.Text = ComboBoxItem == string.Empty ? State.GuiText.NoneText : ComboBoxItem;
     }
 
     /// <summary>

@@ -76,7 +76,7 @@ public sealed class TaskListForm3 : Form
         this.TaskEntryBox.TextBox1.GotFocus += new EventHandler(TaskEntry_GotFocus);
         this.TaskEntryBox.TextBox1.LostFocus += new EventHandler(TaskEntry_LostFocus);
         
-        this.ButtonCategory.Text = State.GuiText.NoCategory;
+        this.ButtonCategory.Text = State.GuiText.UncategorisedText;
     }
 
     /// <summary>
@@ -179,7 +179,7 @@ public sealed class TaskListForm3 : Form
         this.menuItem21.Click += new System.EventHandler((Object s, EventArgs args) =>
             {
                 TaskListForm frmActionDate = new TaskListForm();
-                frmActionDate.Mode = TaskListForm.FieldType.Start;
+                frmActionDate.Mode = TaskListForm.ai.DeleteTasks;
                 ShowForm(frmActionDate, true);
             });
         //
@@ -189,7 +189,7 @@ public sealed class TaskListForm3 : Form
         this.menuItem22.Click += new System.EventHandler((Object s, EventArgs args) =>
             {
                 TaskListForm frmActionDate = new TaskListForm();
-                frmActionDate.Mode = TaskListForm.FieldType.Due;
+                frmActionDate.Mode = TaskListForm.ai.ChangeCategories;
                 ShowForm(frmActionDate, true);
             });
         //
@@ -323,7 +323,7 @@ public sealed class TaskListForm3 : Form
 
                 Task t = CreateTask(this.TaskEntryBox.Text);
 
-                if (this.ButtonCategory.Text != State.GuiText.NoCategory)
+                if (this.ButtonCategory.Text != State.GuiText.UncategorisedText)
                     t.Categories = this.ButtonCategory.Text;
 
                 State.Tasks.Add(t);
@@ -487,7 +487,7 @@ public sealed class TaskListForm3 : Form
         // The header item goes in last and carries TotalCount, which counts section headers as
         // well as tasks; RealCount counts tasks only, so the empty-list text appears only when no
         // task was listed even if headers were added.
-        ListItemFactory.AddHeaderItem(RealCount == 0 ? State.GuiText.NoTasks : String.Empty, this.TaskList, TotalCount);
+        ListItemFactory.AddHeaderItem(RealCount == 0 ? State.GuiText.EmptyListText : String.Empty, this.TaskList, TotalCount);
     }
 
     // start heading methods
@@ -520,7 +520,7 @@ public sealed class TaskListForm3 : Form
         // Tasks without a category arrive under an empty key and are shown under the no-category
         // text.
         if (category == String.Empty)
-            category = State.GuiText.NoCategory;
+            category = State.GuiText.UncategorisedText;
         else if (State.Settings.CategoriesImportance)
             category = UiTranslator.Translate(category);
 
@@ -628,15 +628,15 @@ public sealed class TaskListForm3 : Form
         this.menuItem20.MenuItems.Clear();
         this.menuItem8.MenuItems.Clear();
 
-        foreach (SettingNode item in State.SettingsTree.items["Hide"])
+        foreach (SettingNode item in State.SettingsTree.entriesByCategory["Filter"])
         {
             this.menuItem20.MenuItems.Add(SettingsMenuHelper.CreateMenuItem(item, new EventHandler((Object s, EventArgs args) =>
                 {
-                    SettingsMenuHelper.ApplyMenuSelection(s, "Hide");
+                    SettingsMenuHelper.ApplyMenuSelection(s, "Filter");
                 })));
         }
 
-        foreach (SettingNode item in State.SettingsTree.items[StringTable.GetString(843171184)])
+        foreach (SettingNode item in State.SettingsTree.entriesByCategory[StringTable.GetString(843171184)])
         {
             this.menuItem8.MenuItems.Add(SettingsMenuHelper.CreateMenuItem(item, new EventHandler(this.SetTaskParameter)));
         }
@@ -740,12 +740,12 @@ public sealed class TaskListForm3 : Form
     {
         // An empty category is shown as the no-category text, and GetCategory maps that text back
         // to an empty string.
-        this.ButtonCategory.Text = category == String.Empty ? State.GuiText.NoCategory : category;
+        this.ButtonCategory.Text = category == String.Empty ? State.GuiText.UncategorisedText : category;
     }
 
     public string GetCategory()
     {
-        if (this.ButtonCategory.Text != State.GuiText.NoCategory)
+        if (this.ButtonCategory.Text != State.GuiText.UncategorisedText)
             return this.ButtonCategory.Text;
 
         return String.Empty;
@@ -763,12 +763,12 @@ public sealed class TaskListForm3 : Form
             // Only the second button of the message box starts the restart.
             iStart = MessageBoxes.ShowMessageBox(State.GuiText.RestartMessage, "Settings5.txt", State.GuiText.RestartPersonalise, State.GuiText.RestartCancel);
 
-            if (iStart == ValtaTia.ManilaDotNetSDK.ManilaMessageBoxHelper.Result.Second)
+            if (iStart == ValtaTia.ManilaDotNetSDK.ManilaMessageBoxHelper.Result.Button2)
             {
                 ProcessStartInfo processStartInfo = new ProcessStartInfo();
                 // The helper executable is started from the program directory just before this
                 // process exits.
-                processStartInfo.FileName = State.PathDirectory + "pHelper.exe";
+                processStartInfo.FileName = State.PathDirectory + @"\pHelper.exe";
 
                 processStartInfo.UseShellExecute = false;
 
@@ -850,12 +850,12 @@ public sealed class TaskListForm3 : Form
     {
         String text = String.Concat(StringTable.GetString(843171548), 0.79902, StringTable.GetString(843171539));
 
-        if (State.Settings.InterfaceLanguage != Settings.SettingLanguage.Australian && State.Settings.InterfaceLanguage != Settings.SettingLanguage.Custom)
+        if (State.Settings.InterfaceLanguage != Settings.SettingLanguage.English && State.Settings.InterfaceLanguage != Settings.SettingLanguage.Custom)
         {
             text += StringTable.GetString(843171073) + State.GuiText.Credit;
         }
 
-        MessageBoxes.ShowMessageBox(State.GuiText.pTasks, text, State.GuiText.Website);
+        MessageBoxes.ShowMessageBox(State.GuiText.AboutTitleText, text, State.GuiText.Website);
     }
 
 

@@ -104,7 +104,7 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
     TaskEditorForm frm = new TaskEditorForm (((TaskListItem)sender).itemId);
     frm.ShowDialog ();
     // The main form is refreshed after the editor closes, so edits made there show in the list.
-    pTasks.State.frmMain.cw ();
+    pTasks.State.frmMain.RefreshTasks ();
     }
 
   /// <summary>
@@ -202,7 +202,7 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
     str = dateTime.ToShortDateString ();
     if (pTasks.State.Settings.ShowDueLabel)
       {
-    str = pTasks.State.GuiText.sb + StringTable.GetString(843170385) + str;
+    str = pTasks.State.GuiText.DueDateText + StringTable.GetString(843170385) + str;
       }
     else
       {
@@ -222,7 +222,7 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
     str = dateTime.ToShortDateString ();
     if (pTasks.State.Settings.ShowStartLabel)
       {
-    str = pTasks.State.GuiText.st + StringTable.GetString(843170385) + str;
+    str = pTasks.State.GuiText.StartDateText + StringTable.GetString(843170385) + str;
       }
     else
       {
@@ -273,7 +273,7 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
   {
     row.Complete = true;
     row.Update ();
-    pTasks.State.frmMain.cw ();
+    pTasks.State.frmMain.RefreshTasks ();
     }
 
   /// <summary>
@@ -295,7 +295,7 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
       return;
       }
     // The prompt title shows at most 25 subject characters plus a suffix.
-    ManilaMessageBoxHelper.Result result = MessageBoxes.ShowMessageBox (pOTask.Subject.Length > 25 ? pOTask.Subject.Substring (0, 25) + StringTable.GetString (843170861) : pOTask.Subject, StringTable.GetString(843171073) + pTasks.State.GuiText.ry, pTasks.State.GuiText.sw, pTasks.State.GuiText.sl);
+    ManilaMessageBoxHelper.Result result = MessageBoxes.ShowMessageBox (pOTask.Subject.Length > 25 ? pOTask.Subject.Substring (0, 25) + StringTable.GetString (843170861) : pOTask.Subject, StringTable.GetString(843171073) + pTasks.State.GuiText.ry, pTasks.State.GuiText.YesButtonText, pTasks.State.GuiText.NoButtonText);
     if (result == ManilaMessageBoxHelper.Result.Button1) {
       MarkComplete (pOTask);
       return;

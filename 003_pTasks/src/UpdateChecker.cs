@@ -10,7 +10,7 @@ using System.Threading;
 public static class UpdateChecker
 {
 	public static readonly string VersionUrl = StringTable.GetString(843174635);
-	public static readonly string UpdateFilePath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase) + StringTable.GetString(843174167);
+	public static readonly string UpdateFilePath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location) + StringTable.GetString(843174167);
 	public static string UpdateFileUrl = StringTable.GetString(843174177);
 
 

@@ -36,7 +36,7 @@ public sealed partial class CategoryPickerForm3 : Form
     {
         SelectedCategory = preSelectedCategory;
         InitializeComponent();
-        MainHeader.Text = State.GuiText.rz;
+        MainHeader.Text = State.GuiText.CategoryText;
 
         // LOCALIZ
         UiTranslator.TranslateForm(this);

@@ -87,7 +87,7 @@ public static partial class UiTranslator
         {
             // English always keeps the original label, and so does a key whose translation is
             // still empty.
-            if (State.Settings.InterfaceLanguage != Language.English && TranslationDictionary[Normalize(label)] != string.Empty)
+            if (State.Settings.InterfaceLanguage != Settings.SettingLanguage.English && TranslationDictionary[Normalize(label)] != string.Empty)
             {
                 return TranslationDictionary[Normalize(label)];
             }
@@ -125,7 +125,7 @@ public static partial class UiTranslator
     /// </summary>
     public static void LoadTranslations()
     {
-        if (State.Settings.InterfaceLanguage == Language.English)
+        if (State.Settings.InterfaceLanguage == Settings.SettingLanguage.English)
         {
             return;
         }

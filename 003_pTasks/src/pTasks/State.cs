@@ -23,7 +23,7 @@ namespace pTasks
         /// <summary>
         /// Initialises Applications Path Directory.
         /// </summary>
-        public readonly static String PathDirectory = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase);
+        public readonly static String PathDirectory = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
         /// <summary>
         /// Version.
         /// </summary>

@@ -1,0 +1,11 @@
+public sealed partial class TaskListForm
+{
+    /// <summary>
+    /// What the selected tasks are picked for.
+    /// </summary>
+    public enum ai
+    {
+        DeleteTasks,
+        ChangeCategories,
+    }
+}
