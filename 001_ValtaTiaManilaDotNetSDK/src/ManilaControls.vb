@@ -13,10 +13,36 @@ Public Class ManilaHeader
 End Class
 
 ''' <summary>
-''' Push button that shows its Text in its Font and raises Click.
+''' Push button that shows its Text centred in its Font and raises Click.
 ''' </summary>
 Public Class ManilaButton
-    Inherits Button
+    Inherits Control
+
+    Private Pressed As Boolean
+
+    Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        MyBase.OnMouseDown(e)
+        Pressed = True
+        Invalidate()
+    End Sub
+
+    Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
+        MyBase.OnMouseUp(e)
+        Pressed = False
+        Invalidate()
+    End Sub
+
+    Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
+        MyBase.OnTextChanged(e)
+        Invalidate()
+    End Sub
+
+    Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+        MyBase.OnPaint(e)
+        ControlPaint.DrawButton(e.Graphics, ClientRectangle, If(Pressed, ButtonState.Pushed, ButtonState.Normal))
+        Dim s As SizeF = e.Graphics.MeasureString(Text, Font)
+        e.Graphics.DrawString(Text, Font, New SolidBrush(ForeColor), (Width - s.Width) / 2, (Height - s.Height) / 2)
+    End Sub
 End Class
 
 ''' <summary>
