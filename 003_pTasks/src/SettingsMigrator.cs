@@ -8,6 +8,8 @@ public static class SettingsMigrator
 {
     public static void Migrate()
     {
+        // Update0598 saves, which stamps the current version, so the loaded version is kept here.
+        double loadedVersion = State.Settings.SettingsVersion;
         // If the version already matches, nothing runs. This includes the per-load reset below.
         if (0.79902 == State.Settings.SettingsVersion)
             return;
@@ -17,16 +19,16 @@ public static class SettingsMigrator
         // The steps below apply only to settings read from a file, not to fresh defaults.
         if (State.Settings.SettingsWereLoadedFromFile == false) return;
 
-        UpdatesSinceLastSettingsWereSaved();
+        UpdatesSinceLastSettingsWereSaved(loadedVersion);
 
     }
 
-    private static void UpdatesSinceLastSettingsWereSaved()
+    private static void UpdatesSinceLastSettingsWereSaved(double loadedVersion)
     {
         // The one-week notification pause is cleared each time this runs.
         State.Settings.DisableNotificationsForAweek = false;
 
-        if (State.Settings.SettingsVersion < 0.714)
+        if (loadedVersion < 0.714)
             Update0735();
     }
 

@@ -1,0 +1,53 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Threading;
+using pTasks;
+using Xunit;
+
+public class CrashAndRestartTests
+{
+    [Fact]
+    public void ACrashReportIsWrittenToTheLog()
+    {
+        Fresh.Start();
+        Exception error;
+        try
+        {
+            throw new InvalidOperationException("boom");
+        }
+        catch (Exception e)
+        {
+            error = e;
+        }
+
+        ErrorReportForm report = new ErrorReportForm(error);
+
+        string log = Private.Get<string>(report, "logPath");
+        string text = File.ReadAllText(log);
+        File.Delete(log);
+        Assert.Contains("boom", text);
+        Assert.Contains(nameof(ACrashReportIsWrittenToTheLog), text);
+    }
+
+    [Fact]
+    public void TheHelperStartsPTasksFromItsOwnFolderAfterFourSeconds()
+    {
+        string folder = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString());
+        Directory.CreateDirectory(folder);
+        File.Copy(Path.Combine(Path.GetDirectoryName(typeof(State).Assembly.Location), "pHelper.exe"), Path.Combine(folder, "pHelper.exe"));
+        string started = Path.Combine(folder, "started");
+        File.WriteAllText(Path.Combine(folder, "pTasks.exe"), "#!/bin/sh\ntouch '" + started + "'\n");
+        Process.Start("chmod", "+x '" + Path.Combine(folder, "pTasks.exe") + "'").WaitForExit();
+
+        Stopwatch clock = Stopwatch.StartNew();
+        Process helper = Process.Start(new ProcessStartInfo("mono", "'" + Path.Combine(folder, "pHelper.exe") + "'") { UseShellExecute = false });
+        helper.WaitForExit(15000);
+        while (!File.Exists(started) && clock.ElapsedMilliseconds < 15000)
+            Thread.Sleep(100);
+
+        Assert.True(File.Exists(started));
+        Assert.InRange(clock.ElapsedMilliseconds, 4000, 15000);
+        Directory.Delete(folder, true);
+    }
+}

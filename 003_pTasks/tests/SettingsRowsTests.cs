@@ -1,0 +1,66 @@
+using System.Collections.Generic;
+using System.Drawing;
+using System.Linq;
+using ValtaTia.ManilaDotNetSDK;
+using pTasks;
+using Xunit;
+
+public class SettingsRowsTests
+{
+    static readonly List<ISettingAccessor> Rows = new List<ISettingAccessor>();
+
+    static ISettingAccessor Add(string group, string field)
+    {
+        SettingNode node = State.SettingsTree.entriesByCategory[group].Single(n => n.DisplayText == field);
+        PropertyBindingHelper.AddItem(node, Rows.Count, new KListControl(), Rows);
+        return Rows.Last();
+    }
+
+    [Fact]
+    public void EachKindOfSettingGetsItsRowAndTheRowsWriteBackOnSave()
+    {
+        Fresh.Start();
+        Rows.Clear();
+        OnOffItem entry = (OnOffItem)Add("General", "AllowTaskEntry");
+        CounterItem height = (CounterItem)Add("General", "ListHeight");
+        ColorPickerItem separator = (ColorPickerItem)Add("Separators", "ColorSeparator");
+        ExclusiveCheckItem2 dated = (ExclusiveCheckItem2)Add("Filter", "ShowDated");
+
+        Assert.Equal(ManilaPanelOnOffItem.Status.On, entry.GetValue());
+        Assert.Equal(55.0, height.GetValue());
+        Assert.Equal(Color.DarkGray.ToArgb(), separator.GetValue());
+        Assert.False(dated.Checked);
+
+        entry.SetValue(ManilaPanelOnOffItem.Status.Off);
+        height.SetValue(60);
+        separator.SetValue(Color.Red.ToArgb());
+        dated.SetValue(true);
+        PropertyBindingHelper.PersistItems(Rows);
+
+        Settings.LoadSettings();
+        Assert.False(State.Settings.AllowTaskEntry);
+        Assert.Equal(60, State.Settings.ListHeight);
+        Assert.Equal(Color.Red.ToArgb(), State.Settings.ColorSeparator);
+        Assert.True(State.Settings.ShowDated);
+    }
+
+    [Fact]
+    public void AnExclusiveRowClearsTheOthersOfItsSetAndTheLastOneStaysChecked()
+    {
+        Fresh.Start();
+        Rows.Clear();
+        foreach (SettingNode node in State.SettingsTree.entriesByCategory["Filter"])
+            PropertyBindingHelper.AddItem(node, Rows.Count, new KListControl(), Rows);
+        ExclusiveCheckItem2 all = Rows.OfType<ExclusiveCheckItem2>().Single(r => r.GetSetting().DisplayText == "ShowAll");
+        ExclusiveCheckItem2 active = Rows.OfType<ExclusiveCheckItem2>().Single(r => r.GetSetting().DisplayText == "ShowIncomplete");
+        Assert.True(active.Checked);
+
+        all.Checked = true;
+        ((KListControl.IKListItem)all).OnMouseUp(0, 0, false);
+        Assert.Equal(new[] { "ShowAll" }, Rows.OfType<ExclusiveCheckItem2>().Where(r => r.Checked).Select(r => r.GetSetting().DisplayText));
+
+        all.Checked = false;
+        ((KListControl.IKListItem)all).OnMouseUp(0, 0, false);
+        Assert.True(all.Checked);
+    }
+}
