@@ -1,11 +1,19 @@
+using System;
+using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
+using Microsoft.WindowsMobile.PocketOutlook;
 using ValtaTia.ManilaDotNetSDK;
 using pTasks;
 using Xunit;
 
 public class MainFormTests
 {
+    static List<TaskListItem> Rows(KListControl list)
+    {
+        return Enumerable.Range(0, list.Count).Select(i => list[i]).OfType<TaskListItem>().ToList();
+    }
+
     static TaskListForm3 Open()
     {
         State.frmMain = new TaskListForm3();
@@ -81,5 +89,45 @@ public class MainFormTests
         Private.Click(Private.Get<ManilaButton>(form, "ButtonCategory"));
 
         Assert.Equal("Garden", form.GetCategory());
+    }
+
+    [Fact]
+    public void TappingTheRightOfATaskRowCompletesItOnceConfirmed()
+    {
+        Fresh.Start(Fresh.NewTask("a"));
+        TaskListForm3 form = Open();
+        KListControl list = Private.Get<KListControl>(form, "TaskList");
+
+        Answer.Next(Answer.Press(State.GuiText.NoButtonText));
+        ((KListControl.IKListItem)Rows(list).Single()).OnMouseUp(list.Width - 5, 5, true);
+        Assert.False(Fresh.Stored().Single().Complete);
+        Assert.False(Rows(list).Single().Checked);
+
+        Answer.Next(Answer.Press(State.GuiText.YesButtonText));
+        ((KListControl.IKListItem)Rows(list).Single()).OnMouseUp(list.Width - 5, 5, true);
+        Assert.True(Fresh.Stored().Single().Complete);
+    }
+
+    [Fact]
+    public void TheSelectedTasksAreDeletedOrGivenANewCategoryOnceConfirmed()
+    {
+        Fresh.Start(Fresh.NewTask("a"), Fresh.NewTask("b"), Fresh.NewTask("c"));
+        TaskListForm form = new TaskListForm { Mode = TaskListForm.ai.DeleteTasks };
+        Private.Call(form, "OnFormLoad", null, EventArgs.Empty);
+        Rows(Private.Get<KListControl>(form, "listControl")).Single(r => r.SourceTask.Subject == "a").Checked = true;
+        Answer.Next(Answer.Press(State.GuiText.YesButtonText));
+        Private.Get<MenuItem>(form, "menuSelect").PerformClick();
+        Assert.Equal(new[] { "b", "c" }, Fresh.Stored().Select(t => t.Subject));
+
+        form = new TaskListForm { Mode = TaskListForm.ai.ChangeCategories };
+        Private.Call(form, "OnFormLoad", null, EventArgs.Empty);
+        Rows(Private.Get<KListControl>(form, "listControl")).Single(r => r.SourceTask.Subject == "c").Checked = true;
+        Answer.Next(Answer.Press(State.GuiText.YesButtonText), f =>
+        {
+            ((CategoryPickerForm3)f).searchBox.Text = "Garden";
+            Answer.Press("Done")(f);
+        });
+        Private.Get<MenuItem>(form, "menuSelect").PerformClick();
+        Assert.Equal(new[] { "b:", "c:Garden" }, Fresh.Stored().Select(t => t.Subject + ":" + t.Categories));
     }
 }

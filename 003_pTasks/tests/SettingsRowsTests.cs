@@ -1,6 +1,8 @@
+using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
+using System.Windows.Forms;
 using ValtaTia.ManilaDotNetSDK;
 using pTasks;
 using Xunit;
@@ -62,5 +64,43 @@ public class SettingsRowsTests
         all.Checked = false;
         ((KListControl.IKListItem)all).OnMouseUp(0, 0, false);
         Assert.True(all.Checked);
+    }
+
+    [Fact]
+    public void ACounterRowStepsItsValueWithItsTwoButtons()
+    {
+        Fresh.Start();
+        Rows.Clear();
+        CounterItem height = (CounterItem)Add("General", "ListHeight");
+        KListControl.IKListItem row = height;
+        double scale = Common.ScreenIsVGA ? 1 : 0.5;
+        using (Bitmap image = new Bitmap(480, 100))
+            row.Render(Graphics.FromImage(image), new Rectangle(0, 0, 480, 100), false);
+        bool scroll = true;
+
+        row.OnMouseDown((int)(480 - 140 * scale) + 2, 12, ref scroll);
+        row.OnMouseUp(0, 0, true);
+        Assert.Equal(56.0, height.GetValue());
+        row.OnMouseDown((int)(480 - 70 * scale) + 2, 12, ref scroll);
+        row.OnMouseUp(0, 0, true);
+        row.OnMouseDown((int)(480 - 70 * scale) + 2, 12, ref scroll);
+        row.OnMouseUp(0, 0, true);
+        Assert.Equal(54.0, height.GetValue());
+        Assert.False(scroll);
+    }
+
+    [Fact]
+    public void TheColourPickerTakesEachChannelFromItsSliderWithinRange()
+    {
+        ColorPickerForm picker = new ColorPickerForm(Color.FromArgb(10, 20, 30));
+        ManilaTrackBar red = Private.Get<ManilaTrackBar>(picker, "barr");
+        ManilaTrackBar blue = Private.Get<ManilaTrackBar>(picker, "barb");
+
+        Private.Call(red, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, red.Width * 2, 5, 0));
+        Private.Call(blue, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 0, 5, 0));
+        Assert.Equal(255, red.Value);
+        Private.Call(picker, "saveButton_Click", null, EventArgs.Empty);
+
+        Assert.Equal(Color.FromArgb(255, 20, 0).ToArgb(), picker.SelectedColor.ToArgb());
     }
 }
