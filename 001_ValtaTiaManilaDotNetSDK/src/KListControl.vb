@@ -69,13 +69,11 @@ Public Class KListControl
     ''' Repaints one row.
     ''' </summary>
     Public Overloads Sub Invalidate(ByVal item As IKListItem)
-        Dim top As Integer = -ScrollY
-        For Each row As IKListItem In Rows
-            If row Is item Then
-                Invalidate(New Rectangle(0, top, ClientSize.Width, RowHeight(row)))
+        For Each row As KeyValuePair(Of IKListItem, Rectangle) In Layout()
+            If row.Key Is item Then
+                Invalidate(row.Value)
                 Return
             End If
-            top += RowHeight(row)
         Next
     End Sub
 
@@ -88,23 +86,31 @@ Public Class KListControl
         Return 30
     End Function
 
-    Private Function RowAt(ByVal y As Integer) As IKListItem
+    ''' <summary>
+    ''' Each row with its bounds in client coordinates: stacked from the top of the content, which
+    ''' is scrolled up by ScrollY, and as wide as the list.
+    ''' </summary>
+    Private Iterator Function Layout() As IEnumerable(Of KeyValuePair(Of IKListItem, Rectangle))
         Dim top As Integer = -ScrollY
-        For Each row As IKListItem In Rows
-            If y >= top AndAlso y < top + RowHeight(row) Then Return row
-            top += RowHeight(row)
+        For Each row As IKListItem In Rows.ToArray()
+            Dim bounds As New Rectangle(0, top, ClientSize.Width, RowHeight(row))
+            Yield New KeyValuePair(Of IKListItem, Rectangle)(row, bounds)
+            top += bounds.Height
+        Next
+    End Function
+
+    Private Function RowAt(ByVal y As Integer) As IKListItem
+        For Each row As KeyValuePair(Of IKListItem, Rectangle) In Layout()
+            If y >= row.Value.Top AndAlso y < row.Value.Bottom Then Return row.Key
         Next
         Return Nothing
     End Function
 
     Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
         MyBase.OnPaint(e)
-        Dim top As Integer = -ScrollY
-        For Each row As IKListItem In Rows.ToArray()
-            Dim bounds As New Rectangle(0, top, ClientSize.Width, RowHeight(row))
-            row.Bounds = bounds
-            If bounds.IntersectsWith(e.ClipRectangle) Then row.Render(e.Graphics, bounds, row Is Pressed)
-            top += bounds.Height
+        For Each row As KeyValuePair(Of IKListItem, Rectangle) In Layout()
+            row.Key.Bounds = row.Value
+            If row.Value.IntersectsWith(e.ClipRectangle) Then row.Key.Render(e.Graphics, row.Value, row.Key Is Pressed)
         Next
     End Sub
 
