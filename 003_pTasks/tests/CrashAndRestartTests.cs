@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Threading;
 using pTasks;
 using Xunit;
@@ -28,6 +29,32 @@ public class CrashAndRestartTests
         File.Delete(log);
         Assert.Contains("boom", text);
         Assert.Contains(nameof(ACrashReportIsWrittenToTheLog), text);
+    }
+
+    [Fact]
+    public void AFaultInTheMainWindowReachesTheCrashReport()
+    {
+        // A task row throws when drawn (its field name is hidden); Main's catch must report it.
+        Fresh.Start(Fresh.NewTask("Buy milk"));
+        Settings.SaveSettings();
+        string folder = Path.GetDirectoryName(State.PathDirectory);
+        string logs = Path.GetFileName(State.PathDirectory) + StringTable.GetString(843169927) + "*";
+        foreach (string old in Directory.GetFiles(folder, logs))
+            File.Delete(old);
+
+        Process program = Process.Start(new ProcessStartInfo("mono", "'" + Path.Combine(State.PathDirectory, "pTasks.exe") + "'") { UseShellExecute = false });
+        Stopwatch clock = Stopwatch.StartNew();
+        while (Directory.GetFiles(folder, logs).Length == 0 && !program.HasExited && clock.ElapsedMilliseconds < 30000)
+            Thread.Sleep(100);
+        bool running = !program.HasExited;
+        if (running)
+            program.Kill();
+
+        Assert.True(running);
+        string log = Directory.GetFiles(folder, logs).Single();
+        string text = File.ReadAllText(log);
+        File.Delete(log);
+        Assert.Contains("TaskListItem.DrawCheckBox", text);
     }
 
     [Fact]
