@@ -41,7 +41,9 @@ Public Class ManilaButton
         MyBase.OnPaint(e)
         ControlPaint.DrawButton(e.Graphics, ClientRectangle, If(Pressed, ButtonState.Pushed, ButtonState.Normal))
         Dim s As SizeF = e.Graphics.MeasureString(Text, Font)
-        e.Graphics.DrawString(Text, Font, New SolidBrush(ForeColor), (Width - s.Width) / 2, (Height - s.Height) / 2)
+        Using b As New SolidBrush(ForeColor)
+            e.Graphics.DrawString(Text, Font, b, (Width - s.Width) / 2, (Height - s.Height) / 2)
+        End Using
     End Sub
 End Class
 
@@ -197,7 +199,9 @@ Public Class ManilaCheckBox
             img = If(_checked, My.Resources.ImagesCheckBox.CS_GrayChked_qvga, My.Resources.ImagesCheckBox.CS_GrayUnChked_qvga)
         End If
         e.Graphics.DrawImage(img, 0, 0)
-        e.Graphics.DrawString(Text, Font, New SolidBrush(ForeColor), img.Width + 4, 0)
+        Using b As New SolidBrush(ForeColor)
+            e.Graphics.DrawString(Text, Font, b, img.Width + 4, 0)
+        End Using
     End Sub
 End Class
 

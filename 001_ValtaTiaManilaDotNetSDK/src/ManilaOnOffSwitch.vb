@@ -79,7 +79,7 @@ Public Class ManilaOnOffSwitch
                 End If
             Else
                 If Stat = Status.On Then
-                    Image = My.Resources.ImagesOnOffSwitch.btn_disabled_off
+                    Image = My.Resources.ImagesOnOffSwitch.btn_disabled_on
                 ElseIf Stat = Status.Off Then
                     Image = My.Resources.ImagesOnOffSwitch.btn_disabled_off
                 ElseIf Stat = Status.TurningOff Then
@@ -102,7 +102,7 @@ Public Class ManilaOnOffSwitch
                 End If
             Else
                 If Stat = Status.On Then
-                    Image = My.Resources.ImagesOnOffSwitch.btn_disabled_off_qvga
+                    Image = My.Resources.ImagesOnOffSwitch.btn_disabled_on_qvga
                 ElseIf Stat = Status.Off Then
                     Image = My.Resources.ImagesOnOffSwitch.btn_disabled_off_qvga
                 ElseIf Stat = Status.TurningOff Then
@@ -148,8 +148,7 @@ Public Class ManilaOnOffSwitch
         End Select
     End Sub
     ''' <summary>
-    ''' A release counts as inside when the Width-by-Height rectangle starting at the release point
-    ''' overlaps the client area, i.e. -Width &lt; X &lt; Width and -Height &lt; Y &lt; Height.
+    ''' A release counts as inside when the release point lies in the client area.
     ''' </summary>
     Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
         MyBase.OnMouseUp(e)
@@ -158,7 +157,7 @@ Public Class ManilaOnOffSwitch
             Case Status.TurningOff
             Case Status.TurningOn
             Case Else
-                If Not (Rectangle.Intersect(ClientRectangle, New Rectangle(e.X, e.Y, Width, Height)) = Rectangle.Empty) Then
+                If ClientRectangle.Contains(e.X, e.Y) Then
                     ' The toggle goes through CurrentStatus so that StatusChanged fires.
                     ' Transitional states never reach this branch.
                     If CurrentStatus = Status.Off Then

@@ -154,15 +154,22 @@ Public Class ManilaPanelButtonItem
     ''' </summary>
     Public Sub Render(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal param1 As Boolean) Implements KListControl.IKListItem.Render
         If BtnImage Is Nothing Then BtnImage = My.Resources.ImagesButton.ses_btn_retry_nor
-        If _SS Then g.DrawLine(New Pen(_SC), 0, bounds.Y, Par.Width, bounds.Y)
+        If _SS Then
+            Using p As New Pen(_SC)
+                g.DrawLine(p, 0, bounds.Y, Par.Width, bounds.Y)
+            End Using
+        End If
         Dim margin As Integer = If(Common.ScreenIsVGA, 10, 5)
         Pos = New Rectangle(bounds.Right - margin - Btn.Width, bounds.Y + (bounds.Height - Btn.Height) \ 2, Btn.Width, Btn.Height)
         g.DrawImage(BtnImage, Pos, New Rectangle(0, 0, BtnImage.Width, BtnImage.Height), GraphicsUnit.Pixel)
         Dim f As Font = If(fnt, Common.GetButtonsManilaFont(9))
         Dim s As SizeF = g.MeasureString(_Text, f)
-        g.DrawString(_Text, f, New SolidBrush(BtnCol), Pos.X + (Pos.Width - s.Width) / 2, Pos.Y + (Pos.Height - s.Height) / 2)
+        Using b As New SolidBrush(BtnCol)
+            g.DrawString(_Text, f, b, Pos.X + (Pos.Width - s.Width) / 2, Pos.Y + (Pos.Height - s.Height) / 2)
+        End Using
         s = g.MeasureString(TXT, f)
-        g.DrawString(TXT, f, New SolidBrush(Color.Black), margin, bounds.Y + (bounds.Height - s.Height) / 2)
+        g.DrawString(TXT, f, Brushes.Black, margin, bounds.Y + (bounds.Height - s.Height) / 2)
+        If fnt Is Nothing Then f.Dispose()
     End Sub
     ''' <summary>
     ''' A press inside Pos shows the pressed image and stops the list from scrolling. Anywhere else

@@ -111,19 +111,26 @@ Public Class ManilaPanelCheckBoxItem
         IA.SetColorKey(Color.Magenta, Color.Magenta)
         Dim Y As Integer = bounds.Y
         ' The separator runs along the row's top edge across the full list width.
-        If _SS Then g.DrawLine(New Pen(_SC), 0, Y, Par.Width, Y)
+        If _SS Then
+            Using p As New Pen(_SC)
+                g.DrawLine(p, 0, Y, Par.Width, Y)
+            End Using
+        End If
         If Common.ScreenIsVGA Then
-            g.DrawString(text1, fn, New SolidBrush(Color.Black), 70, Y + 14)
-            g.DrawString(text2, fn2, New SolidBrush(Color.Black), 70, Y + 42)
+            g.DrawString(text1, fn, Brushes.Black, 70, Y + 14)
+            g.DrawString(text2, fn2, Brushes.Black, 70, Y + 42)
             ' The check box rectangle (right margin 16, or 8 on QVGA, and 41x34 or 21x17) is
             ' repeated in OnMouseDown and OnMouseUp as the hit area, so all three must change
             ' together.
             g.DrawImage(SwitchImage, New Rectangle(Par.Width - 16 - Switch.Width, bounds.Y + diff, 41, 34), 0, 0, 41, 34, GraphicsUnit.Pixel, IA)
         Else
-            g.DrawString(text1, fn, New SolidBrush(Color.Black), 35, Y + 7)
-            g.DrawString(text2, fn2, New SolidBrush(Color.Black), 35, Y + 20)
+            g.DrawString(text1, fn, Brushes.Black, 35, Y + 7)
+            g.DrawString(text2, fn2, Brushes.Black, 35, Y + 20)
             g.DrawImage(SwitchImage, New Rectangle(Par.Width - 8 - Switch.Width, bounds.Y + diff, 21, 17), 0, 0, 21, 17, GraphicsUnit.Pixel, IA)
         End If
+        fn.Dispose()
+        fn2.Dispose()
+        IA.Dispose()
 
     End Sub
     Public Event StatusChanged(ByVal Sender As Object, ByVal Checked As Boolean)

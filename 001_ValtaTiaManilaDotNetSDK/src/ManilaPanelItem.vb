@@ -84,7 +84,9 @@ Public Class ManilaPanelItem
         ' The separator is drawn along the top edge of the row across the full parent width, so
         ' Parent must be set before a render with ShowSeparator on.
         If _SS Then
-            g.DrawLine(New Pen(_SC), 0, sy, Par.Width, sy)
+            Using p As New Pen(_SC)
+                g.DrawLine(p, 0, sy, Par.Width, sy)
+            End Using
         End If
 
         Dim F, SF As Font
@@ -92,12 +94,14 @@ Public Class ManilaPanelItem
         SF = New Font("Helvetica Neue OTS", 7, FontStyle.Regular)
 
         If Common.ScreenIsVGA = True Then
-            g.DrawString(text1, F, New SolidBrush(Color.Black), 70, sy + 14)
-            g.DrawString(text2, SF, New SolidBrush(Color.Black), 70, sy + 42)
+            g.DrawString(text1, F, Brushes.Black, 70, sy + 14)
+            g.DrawString(text2, SF, Brushes.Black, 70, sy + 42)
         Else ' QVGA
-            g.DrawString(text1, F, New SolidBrush(Color.Black), 35, sy + 7)
-            g.DrawString(text2, SF, New SolidBrush(Color.Black), 35, sy + 20)
+            g.DrawString(text1, F, Brushes.Black, 35, sy + 7)
+            g.DrawString(text2, SF, Brushes.Black, 35, sy + 20)
         End If
+        F.Dispose()
+        SF.Dispose()
 
     End Sub
 
@@ -175,8 +179,9 @@ Public Class ManilaPanelItem
     End Sub
 
     Public Sub OnMouseUp(ByVal X As Integer, ByVal Y As Integer, ByVal IsSamePoint As Boolean) Implements KListControl.IKListItem.OnMouseUp
-        ' Until the first render, bnds is empty and no click is raised.
-        If bnds.Contains(X, Y) Then
+        ' Until the first render, bnds is empty and no click is raised. Only a tap without movement
+        ' counts as a click, so a drag that scrolls the list does not.
+        If bnds.Contains(X, Y) And IsSamePoint Then
             RaiseEvent OnClick(Me)
         End If
     End Sub

@@ -97,7 +97,9 @@ Public Class ManilaPanelOnOffItem
 
         Dim sy As Integer = bounds.Y
         If _SS Then
-            g.DrawLine(New Pen(_SC), 0, sy, Par.Width, sy)
+            Using p As New Pen(_SC)
+                g.DrawLine(p, 0, sy, Par.Width, sy)
+            End Using
         End If
 
         Dim F, SF As Font
@@ -105,16 +107,18 @@ Public Class ManilaPanelOnOffItem
         SF = New Font("Helvetica Neue OTS", 7, FontStyle.Regular)
 
         If Common.ScreenIsVGA = True Then
-            g.DrawString(text1, F, New SolidBrush(Color.Black), 70, sy + 14)
-            g.DrawString(text2, SF, New SolidBrush(Color.Black), 70, sy + 42)
+            g.DrawString(text1, F, Brushes.Black, 70, sy + 14)
+            g.DrawString(text2, SF, Brushes.Black, 70, sy + 42)
             ' The right margin is 16 on VGA and 8 on QVGA. The hit rectangles in OnMouseDown and
             ' OnMouseUp use the same position and must be kept in step with it.
             g.DrawImage(SwitchImage, Par.Width - 16 - Switch.Width, bounds.Y + diff)
         Else ' QVGA
-            g.DrawString(text1, F, New SolidBrush(Color.Black), 35, sy + 7)
-            g.DrawString(text2, SF, New SolidBrush(Color.Black), 35, sy + 20)
+            g.DrawString(text1, F, Brushes.Black, 35, sy + 7)
+            g.DrawString(text2, SF, Brushes.Black, 35, sy + 20)
             g.DrawImage(SwitchImage, Par.Width - 8 - Switch.Width, bounds.Y + diff)
         End If
+        F.Dispose()
+        SF.Dispose()
 
     End Sub
 
@@ -221,7 +225,7 @@ Public Class ManilaPanelOnOffItem
                 End If
             Else
                 If Stat = ValtaTia.ManilaDotNetSDK.ManilaPanelOnOffItem.Status.On Then
-                    SwitchImage = My.Resources.ImagesOnOffSwitch.btn_disabled_off
+                    SwitchImage = My.Resources.ImagesOnOffSwitch.btn_disabled_on
                 ElseIf Stat = ValtaTia.ManilaDotNetSDK.ManilaPanelOnOffItem.Status.Off Then
                     SwitchImage = My.Resources.ImagesOnOffSwitch.btn_disabled_off
                 ElseIf Stat = ValtaTia.ManilaDotNetSDK.ManilaPanelOnOffItem.Status.TurningOff Then
@@ -243,7 +247,7 @@ Public Class ManilaPanelOnOffItem
                 End If
             Else
                 If Stat = ValtaTia.ManilaDotNetSDK.ManilaPanelOnOffItem.Status.On Then
-                    SwitchImage = My.Resources.ImagesOnOffSwitch.btn_disabled_off_qvga
+                    SwitchImage = My.Resources.ImagesOnOffSwitch.btn_disabled_on_qvga
                 ElseIf Stat = ValtaTia.ManilaDotNetSDK.ManilaPanelOnOffItem.Status.Off Then
                     SwitchImage = My.Resources.ImagesOnOffSwitch.btn_disabled_off_qvga
                 ElseIf Stat = ValtaTia.ManilaDotNetSDK.ManilaPanelOnOffItem.Status.TurningOff Then
@@ -296,7 +300,7 @@ Public Class ManilaPanelOnOffItem
     Public Property CurrentStatus As Status
         Get
             ' The backing value starts as On, the enum's zero member. Assigning On before any
-            ' other value therefore returns early and loads no image.
+            ' other value therefore returns early; the constructor has loaded its image.
             Return ret
         End Get
         Set(ByVal value As Status)

@@ -91,7 +91,7 @@ Public Class ManilaPanelSeparatorItem
         ' Centers the label vertically. Example: row 32, text 14 high gives y = 9.
         Dim y As Single = bounds.Height / 2 - s.Height / 2
         ' The left margin is 10 at every resolution.
-        g.DrawString(_Text, fnt, New SolidBrush(Color.Black), 10, y + bounds.Y)
+        g.DrawString(_Text, fnt, Brushes.Black, 10, y + bounds.Y)
     End Sub
 
     Dim _y As Integer = 0

@@ -75,8 +75,11 @@ Public Class ManilaProgressBar
 
         GG.DrawImage(EMPTYIMG, ClientRectangle, New Rectangle(0, 0, EMPTYIMG.Width, EMPTYIMG.Height), GraphicsUnit.Pixel)
 
-        ' Equal limits leave no range to divide by, so the fill is skipped.
-        If Maximum_ - Minimum_ = 0 Then Exit Sub
+        ' Equal limits leave no range to divide by, so the fill is skipped and the empty bar shown.
+        If Maximum_ - Minimum_ = 0 Then
+            e.Graphics.DrawImage(HidedRender, 0, 0)
+            Exit Sub
+        End If
 
         Dim p As Double = (Value_ - Minimum_) / (Maximum_ - Minimum_)
         ' Example: range 0-100, value 25, width 347 gives 86.75, stored as 87.
@@ -94,8 +97,9 @@ Public Class ManilaProgressBar
 
         ' The buffer must match the control size, so it is rebuilt on every resize together with
         ' its Graphics.
-        HidedRender = New Bitmap(Width, Height)
         If Not GG Is Nothing Then GG.Dispose()
+        If Not HidedRender Is Nothing Then HidedRender.Dispose()
+        HidedRender = New Bitmap(Width, Height)
         GG = Graphics.FromImage(HidedRender)
     End Sub
 

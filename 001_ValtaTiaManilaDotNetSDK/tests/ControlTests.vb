@@ -47,6 +47,11 @@ Public Class ControlTests
         switch.Tap(5, 5)
         Assert.Equal(ManilaOnOffSwitch.Status.On, switch.CurrentStatus)
         Assert.Equal(New ManilaOnOffSwitch.Status() {ManilaOnOffSwitch.Status.On}, changes.ToArray())
+
+        ' A disabled switch still shows whether it is on.
+        Dim disabledOn As Object = ShownImage(GetType(ManilaOnOffSwitch), "Image", switch)
+        switch.CurrentStatus = ManilaOnOffSwitch.Status.Off
+        Assert.NotSame(disabledOn, ShownImage(GetType(ManilaOnOffSwitch), "Image", switch))
     End Sub
 
     <Fact>
@@ -59,7 +64,7 @@ Public Class ControlTests
 
         bar.MinimumChange = 100
         bar.MaximumChange = 100
-        Assert.Equal(Color.White.ToArgb(), bar.Paint().GetPixel(10, 5).ToArgb())
+        Assert.Equal(Color.Blue.ToArgb(), bar.Paint().GetPixel(10, 5).ToArgb())
     End Sub
 
     <Fact>

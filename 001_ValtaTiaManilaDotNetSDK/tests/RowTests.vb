@@ -73,6 +73,28 @@ Public Class RowTests
 
         list.Tap(10, 30)
         Assert.Equal(1, clicks)
+
+        ' A disabled row still shows whether it is on.
+        row.Enabled = False
+        row.CurrentStatus = ManilaPanelOnOffItem.Status.Off
+        Dim disabledOff As Object = ShownImage(GetType(ManilaPanelOnOffItem), "SwitchImage", row)
+        row.CurrentStatus = ManilaPanelOnOffItem.Status.On
+        Assert.NotSame(disabledOff, ShownImage(GetType(ManilaPanelOnOffItem), "SwitchImage", row))
+    End Sub
+
+    <Fact>
+    Public Sub TappingAPanelRowClicksItButDraggingItDoesNot()
+        Dim list As New TestList
+        Dim row As New ManilaPanelItem
+        AddRow(list, row)
+        Dim clicks As Integer = 0
+        AddHandler row.OnClick, Sub(sender) clicks += 1
+
+        list.Tap(10, 30)
+        Assert.Equal(1, clicks)
+        list.Press(10, 30)
+        list.Release(10, 35)
+        Assert.Equal(1, clicks)
     End Sub
 
     <Fact>

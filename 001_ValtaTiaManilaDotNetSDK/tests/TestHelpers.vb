@@ -96,3 +96,12 @@ Friend Module Answer
         Return Nothing
     End Function
 End Module
+
+Friend Module Shown
+    ''' <summary>
+    ''' The image that a switch or row keeps in its private field to draw.
+    ''' </summary>
+    Function ShownImage(ByVal type As Type, ByVal field As String, ByVal o As Object) As Object
+        Return type.GetField(field, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(o)
+    End Function
+End Module
