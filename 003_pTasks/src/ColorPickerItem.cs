@@ -12,9 +12,8 @@ public sealed class ColorPickerItem : ManilaPanelItem, IKListItem, ISettingAcces
     // Metodi
     public ColorPickerItem(Color val)
     {
-        // The constructor stores the Color itself, but Render and ShowPicker unbox an int, so
-        // callers must call SetValue with an ARGB int before the first paint.
-        this.SetValue(val);
+        // Render and ShowPicker unbox an int, so the colour is stored as its ARGB int.
+        this.SetValue(val.ToArgb());
         base.SecondaryText = string.Empty;
         if (Common.ScreenIsVGA)
         {
@@ -44,8 +43,9 @@ public sealed class ColorPickerItem : ManilaPanelItem, IKListItem, ISettingAcces
             // at render time.
             color = Color.FromArgb((int)this.GetValue());
         }
-        p_0.DrawRectangle(new Pen(Color.Black), this.buttonBounds);
-        p_0.FillRectangle(new SolidBrush(color), this.buttonBounds);
+        p_0.DrawRectangle(Pens.Black, this.buttonBounds);
+        using (SolidBrush brush = new SolidBrush(color))
+            p_0.FillRectangle(brush, this.buttonBounds);
     }
 
     // Campi
@@ -82,6 +82,7 @@ public sealed class ColorPickerItem : ManilaPanelItem, IKListItem, ISettingAcces
         win.ShowDialog();
         // The ARGB int of the picker's selection is stored, keeping the int representation.
         this.SetValue(win.SelectedColor.ToArgb());
+        win.Dispose();
         base.Parent.Invalidate(this);
     }
 

@@ -73,16 +73,19 @@ public sealed class CounterItem : ManilaPanelItem, KListControl.IKListItem, ISet
         Color toggleDoneTextColour = (toggleDoneButtonPressed == false) ? Color.Black : Color.White;
         Color sendToPrimaTextColour = (sendToPrimaTodayButtonPressed == false) ? Color.Black : Color.White;
 
-        graphics.DrawRectangle(new Pen(Color.Black), toggleDoneButton);
-        graphics.DrawRectangle(new Pen(Color.Black), sendToPrimaTodayButton);
+        graphics.DrawRectangle(Pens.Black, toggleDoneButton);
+        graphics.DrawRectangle(Pens.Black, sendToPrimaTodayButton);
 
-        graphics.FillRectangle(new SolidBrush(toggleDoneButtonColour), toggleDoneButton);
-        graphics.FillRectangle(new SolidBrush(sendToPrimaTodayButtonColour), sendToPrimaTodayButton);
+        using (SolidBrush brush = new SolidBrush(toggleDoneButtonColour))
+            graphics.FillRectangle(brush, toggleDoneButton);
+        using (SolidBrush brush = new SolidBrush(sendToPrimaTodayButtonColour))
+            graphics.FillRectangle(brush, sendToPrimaTodayButton);
 
         TextPainter.DrawCenteredText(graphics, toggleDoneButtonX, buttonWidth,
             StringTable.GetString(843170431), font, toggleDoneTextColour, bounds.Y + (18 * guiScale));
         TextPainter.DrawCenteredText(graphics, sendToPrimaTodayButtonX, buttonWidth,
             StringTable.GetString(843170423), font, sendToPrimaTextColour, bounds.Y + (18 * guiScale));
+        font.Dispose();
     }
 
     /// <summary>
@@ -94,8 +97,8 @@ public sealed class CounterItem : ManilaPanelItem, KListControl.IKListItem, ISet
         {
             bubbleEvent = false;
             toggleDoneButtonPressed = true;
-            // Only the increase button sets the held flag. The timer callback reads it to choose
-            // between increasing and decreasing.
+            // Only the increase button sets the held flag. The timer callback increases while it is
+            // set, and decreases only while the decrease button is still pressed.
             isMouseDown = true;
             // Holding for 500 ms starts repeating. A shorter tap is handled once in OnMouseUp.
             tmr = new System.Threading.Timer(tmrCallback, this, 500, System.Threading.Timeout.Infinite);
@@ -178,13 +181,13 @@ public sealed class CounterItem : ManilaPanelItem, KListControl.IKListItem, ISet
         CounterItem ult = (CounterItem)state;
         if (isMouseDown)
             ult.ManualDone_Click();
-        else
+        else if (ult.sendToPrimaTodayButtonPressed)
             ult.ManualSendToday_Click();
 
-        // Keeps stepping every 10 ms after a 100 ms delay for as long as either button is still
-        // pressed.
+        // Steps again after 100 ms for as long as either button is still pressed. Each timer
+        // fires once, so none keeps running after the release.
         if (ult.toggleDoneButtonPressed || ult.sendToPrimaTodayButtonPressed)
-            tmr = new System.Threading.Timer(tmrCallback, state, 100, 10);
+            tmr = new System.Threading.Timer(tmrCallback, state, 100, System.Threading.Timeout.Infinite);
     }
 
     private delegate void InvokeAction();

@@ -38,9 +38,11 @@ public sealed class EnumPickerItem : ManilaPanelItem, IKListItem, ISettingAccess
             FontStyle.Bold);
         Color color = (!this.isPressed) ? Color.DarkGray : Color.Black;
         Color color2 = (!this.isPressed) ? Color.Black : Color.White;
-        p_0.DrawRectangle(new Pen(Color.Black), this.buttonBounds);
-        p_0.FillRectangle(new SolidBrush(color), this.buttonBounds);
+        p_0.DrawRectangle(Pens.Black, this.buttonBounds);
+        using (SolidBrush brush = new SolidBrush(color))
+            p_0.FillRectangle(brush, this.buttonBounds);
         TextPainter.DrawCenteredText(p_0, r, num2, this.value.ToString(), font, color2, (double)p_1.Y + 26.0 * (double)this.scale);
+        font.Dispose();
     }
 
     // Campi
@@ -80,6 +82,7 @@ public sealed class EnumPickerItem : ManilaPanelItem, IKListItem, ISettingAccess
     {
         CategoryPickerForm2 picker = new CategoryPickerForm2(base.MainText, this.value.ToString(), this.Options);
         picker.ShowDialog();
+        picker.Dispose();
         // The picker's chosen string is parsed back into the current value's own enum type,
         // ignoring case; value must already hold an enum before the picker opens.
         this.value = Enum.Parse(this.value.GetType(), CategoryPickerForm2.SelectedValue, true);

@@ -184,9 +184,9 @@ public sealed class ErrorReportForm : Form
   void WriteLogFile ()
 
   {
-    // The date parts are joined without padding or separators, so different times can give the
-    // same name. A second report within the same minute overwrites the first.
-    logPath = pTasks.State.PathDirectory + StringTable.GetString(843169927) + DateTime.Now.Year + DateTime.Now.Month + DateTime.Now.Day + DateTime.Now.Hour + DateTime.Now.Minute + StringTable.GetString(843170482);
+    // The time is written in full, with padded parts down to the second, so each report gets its
+    // own name.
+    logPath = pTasks.State.PathDirectory + StringTable.GetString(843169927) + DateTime.Now.ToString("yyyyMMddHHmmss", System.Globalization.CultureInfo.InvariantCulture) + StringTable.GetString(843170482);
     TextWriter textWriter = File.CreateText (logPath);
     textWriter.Write (reportText);
     textWriter.Close ();

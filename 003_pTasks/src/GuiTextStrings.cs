@@ -14,7 +14,7 @@ public sealed class GuiTextStrings
     public string ConfirmText = UiTranslator.Translate(StringTable.GetString(843171674));
     public string CancelText = UiTranslator.Translate(StringTable.GetString(843173210));
     public string HelpText = UiTranslator.Translate(StringTable.GetString(843173310));
-    public string ExitText = StringTable.GetString(843173297);
+    public string ExitText = UiTranslator.Translate(StringTable.GetString(843173297));
     public string NoButtonText = UiTranslator.Translate(StringTable.GetString(843173312));
     public string UncategorisedText = UiTranslator.Translate(StringTable.GetString(843173337));
     public string EmptyListText = UiTranslator.Translate(StringTable.GetString(843173349));

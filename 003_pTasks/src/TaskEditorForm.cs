@@ -1068,6 +1068,7 @@ public sealed class TaskEditorForm : Form
         CategoryPickerForm2 picker = new CategoryPickerForm2(StringTable.GetString(843172318), ManilaButton2.Text,
             GetEnumNames(typeof(Importance)));
         picker.ShowDialog();
+        picker.Dispose();
         // The chosen value is read from a static field after the modal dialog closes, and it
         // becomes the button caption that GetSelectedImportance parses.
         ManilaButton2.Text = CategoryPickerForm2.SelectedValue;
@@ -1084,6 +1085,7 @@ public sealed class TaskEditorForm : Form
         System.Windows.Forms.Application.DoEvents();
         CategoryPickerForm3 picker = new CategoryPickerForm3(GetCategories());
         picker.ShowDialog();
+        picker.Dispose();
         // An empty selection is shown as the "none" caption by SetCategories.
         SetCategories(CategoryPickerForm3.SelectedCategory);
         System.Windows.Forms.Application.DoEvents();
@@ -1099,6 +1101,7 @@ public sealed class TaskEditorForm : Form
         DismissInputPanel();
         EntryForm entry = new EntryForm(TextBox1.Text);
         entry.ShowDialog();
+        entry.Dispose();
         // The notes come back through a static field once the modal editor closes, and they
         // replace TextBox1's text.
         TextBox1.Text = EntryForm.ResultText;
@@ -1148,8 +1151,12 @@ public sealed class TaskEditorForm : Form
         message.Subject = "Task: " + ManilaNewTextBox1.Text;
         message.BodyText = "Task: " + ManilaNewTextBox1.Text + "\nNotes: " + TextBox1.Text;
 
-        //Create a new message using the account object.
-        MessagingApplication.DisplayComposeForm(acc[0], message);
+        //Create a new message using the account object, or let the messaging program pick one
+        //when the phone has none.
+        if (acc.Count > 0)
+            MessagingApplication.DisplayComposeForm(acc[0], message);
+        else
+            MessagingApplication.DisplayComposeForm(message);
     }
 
     /// <summary>

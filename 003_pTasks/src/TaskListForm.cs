@@ -196,6 +196,7 @@ using System.Windows.Forms;
 				CategoryPickerForm3 picker = new CategoryPickerForm3(string.Empty);
 				picker.ShowDialog();
 				string category = CategoryPickerForm3.SelectedCategory;
+				picker.Dispose();
                 System.Windows.Forms.Application.DoEvents();
 
 				if (!picker.categoryChosen)

@@ -729,6 +729,7 @@ public sealed class TaskListForm3 : Form
         // Leaving it as a modal dialog!
         CategoryPickerForm3 sc = new CategoryPickerForm3(this.GetCategory());
         sc.ShowDialog();
+        sc.Dispose();
 
         // The picker's result is read from a static member after the dialog closes.
         this.SetCategory(CategoryPickerForm3.SelectedCategory);

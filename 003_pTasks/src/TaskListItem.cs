@@ -103,6 +103,7 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
       return;
     TaskEditorForm frm = new TaskEditorForm (((TaskListItem)sender).itemId);
     frm.ShowDialog ();
+    frm.Dispose ();
     // The main form is refreshed after the editor closes, so edits made there show in the list.
     pTasks.State.frmMain.RefreshTasks ();
     }
@@ -138,6 +139,10 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
       scale = 0.5f;
     // Strikeout for completed tasks applies only to read-only rows, because editable rows show
     // completion through the check box instead.
+    if (line1Font != null)
+      line1Font.Dispose ();
+    if (line2Font != null)
+      line2Font.Dispose ();
     line1Font = new Font (StringTable.GetString (843171316), pTasks.State.Settings.Line1FontSize, IsReadOnly ? (SourceTask.Complete ? FontStyle.Strikeout : (pTasks.State.Settings.Line1UseBold ? FontStyle.Bold : FontStyle.Regular)) : (pTasks.State.Settings.Line1UseBold ? FontStyle.Bold : FontStyle.Regular));
     line2Font = new Font (StringTable.GetString (843171316), pTasks.State.Settings.Line2FontSize, IsReadOnly ? (SourceTask.Complete ? FontStyle.Strikeout : (pTasks.State.Settings.Line2UseItalic ? FontStyle.Italic : FontStyle.Regular)) : (pTasks.State.Settings.Line2UseItalic ? FontStyle.Italic : FontStyle.Regular));
     // Later checks overwrite earlier ones, so overdue beats importance. A row with no match keeps
@@ -246,6 +251,7 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
     // The box is centred vertically and inset 10 VGA pixels from the right edge.
     Rectangle rectangle = new Rectangle ((int)(rect.Width - image.Width - scale * 10f), (int)(rect.Y + (rect.Height - image.Height) / 2), image.Width, image.Height);
     graphics.DrawImage (image, rectangle, 0, 0, image.Width, image.Height, GraphicsUnit.Pixel, imageAttr);
+    imageAttr.Dispose ();
     }
 
   void DrawImportanceIcon (Graphics graphics, Rectangle rect)

@@ -8,8 +8,9 @@ public static class TextPainter
     /// </summary>
     public static void DrawCenteredText(Graphics graphics, int x, int width, string text, Font font, Color foreColor, double y)
     {
-        graphics.DrawString(text, font, new SolidBrush(foreColor),
-            x + (width - graphics.MeasureString(text, font).Width) / 2,
-            (float)y);
+        using (SolidBrush brush = new SolidBrush(foreColor))
+            graphics.DrawString(text, font, brush,
+                x + (width - graphics.MeasureString(text, font).Width) / 2,
+                (float)y);
     }
 }

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using ValtaTia.ManilaDotNetSDK;
 using pTasks;
@@ -81,6 +82,9 @@ public class SettingsRowsTests
         row.OnMouseDown((int)(480 - 140 * scale) + 2, 12, ref scroll);
         row.OnMouseUp(0, 0, true);
         Assert.Equal(56.0, height.GetValue());
+        // A repeat tick that was already due when the button came up steps no further.
+        ((System.Threading.TimerCallback)typeof(CounterItem).GetField("tmrCallback", BindingFlags.Static | BindingFlags.NonPublic).GetValue(null))(height);
+        Assert.Equal(56.0, height.GetValue());
         row.OnMouseDown((int)(480 - 70 * scale) + 2, 12, ref scroll);
         row.OnMouseUp(0, 0, true);
         row.OnMouseDown((int)(480 - 70 * scale) + 2, 12, ref scroll);
@@ -102,5 +106,13 @@ public class SettingsRowsTests
         Private.Call(picker, "saveButton_Click", null, EventArgs.Empty);
 
         Assert.Equal(Color.FromArgb(255, 20, 0).ToArgb(), picker.SelectedColor.ToArgb());
+
+        // A row made with a colour shows it on its button.
+        KListControl.IKListItem row = new ColorPickerItem(Color.Red);
+        using (Bitmap image = new Bitmap(480, 100))
+        {
+            row.Render(Graphics.FromImage(image), new Rectangle(0, 0, 480, 100), false);
+            Assert.Equal(Color.Red.ToArgb(), image.GetPixel(420, 20).ToArgb());
+        }
     }
 }

@@ -176,6 +176,8 @@ namespace Microsoft.WindowsMobile.PocketOutlook
         private readonly EmailAccount[] accounts = { new EmailAccount() };
 
         public EmailAccount this[int index] { get { return accounts[index]; } }
+
+        public int Count { get { return accounts.Length; } }
     }
 
     public sealed class Recipient
