@@ -15,7 +15,7 @@ Public Class KListControl
         Property Parent() As KListControl
         Property Height() As Integer
         Property YIndex() As Integer
-        Sub Render(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal param1 As Boolean)
+        Sub Render(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal isPressed As Boolean)
         Sub OnMouseDown(ByVal X As Integer, ByVal Y As Integer, ByRef DoScroll As Boolean)
         Sub OnMouseUp(ByVal X As Integer, ByVal Y As Integer, ByVal IsSamePoint As Boolean)
     End Interface

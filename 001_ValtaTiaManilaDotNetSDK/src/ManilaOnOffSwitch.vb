@@ -32,7 +32,7 @@ Public Class ManilaOnOffSwitch
     ''' <summary>
     ''' Backing field for CurrentStatus. It starts at Off to match the image the constructor loads.
     ''' </summary>
-    Dim ret As Status = Status.Off
+    Dim _status As Status = Status.Off
     Public Event StatusChanged(ByVal Sender As Object, ByVal Status As Status)
     Public Enum Status
         [On]
@@ -46,10 +46,10 @@ Public Class ManilaOnOffSwitch
     ''' </summary>
     Property CurrentStatus() As Status
         Get
-            Return ret
+            Return _status
         End Get
         Set(ByVal value As Status)
-            ret = value
+            _status = value
             SetStatusCore(value)
             RaiseEvent StatusChanged(Me, value)
         End Set
@@ -59,10 +59,10 @@ Public Class ManilaOnOffSwitch
     ''' </summary>
     Protected Overrides Sub OnEnabledChanged(ByVal e As System.EventArgs)
         MyBase.OnEnabledChanged(e)
-        SetStatusCore(ret)
+        SetStatusCore(_status)
     End Sub
     ''' <summary>
-    ''' Only swaps the image and repaints. It never changes ret and never raises StatusChanged, so
+    ''' Only swaps the image and repaints. It never changes _status and never raises StatusChanged, so
     ''' it is safe to call just to restore the artwork.
     ''' </summary>
     Protected Sub SetStatusCore(ByVal Stat As Status)
@@ -168,7 +168,7 @@ Public Class ManilaOnOffSwitch
                 Else
                     ' Outside the control, the pressed image is replaced by the unpressed one for
                     ' the unchanged status.
-                    SetStatusCore(ret)
+                    SetStatusCore(_status)
                 End If
         End Select
     End Sub

@@ -72,49 +72,49 @@ Public Class ManilaPanelButtonItem
         End Set
     End Property
 
-    Private _Text As String
+    Private _buttonText As String
     Public Property ButtonText() As String
         Get
-            Return _Text
+            Return _buttonText
         End Get
         Set(ByVal value As String)
             ' VB string = treats Nothing and "" as equal, so setting "" over Nothing is a no-op.
-            If _Text = value Then Exit Property
-            _Text = value
+            If _buttonText = value Then Exit Property
+            _buttonText = value
             Par.Invalidate(Me)
         End Set
     End Property
 
     Private alr As Boolean
-    Private _SS As Boolean
+    Private _showSeparator As Boolean
     Public Property ShowSeparator() As Boolean
         Get
-            Return _SS
+            Return _showSeparator
         End Get
         Set(ByVal value As Boolean)
-            _SS = value
+            _showSeparator = value
             If Par IsNot Nothing Then Par.Invalidate(Me)
         End Set
     End Property
-    Private _SC As Color
+    Private _separatorColor As Color
     Public Property SeparatorColor() As Color
         Get
-            Return _SC
+            Return _separatorColor
         End Get
         Set(ByVal value As Color)
-            _SC = value
+            _separatorColor = value
             If Par IsNot Nothing Then Par.Invalidate(Me)
         End Set
     End Property
     Public Event OnClick(ByVal Sender As Object)
-    Private TXT As String
+    Private _text As String
     Public Property Text() As String
         Get
-            Return TXT
+            Return _text
         End Get
         Set(ByVal value As String)
-            If TXT = value Then Exit Property
-            TXT = value
+            If _text = value Then Exit Property
+            _text = value
             Par.Invalidate(Me)
         End Set
     End Property
@@ -152,10 +152,10 @@ Public Class ManilaPanelButtonItem
     ''' vertically at the right edge with ButtonText in its Font and ForeColor. Pos takes the
     ''' button's place, so that taps reach it.
     ''' </summary>
-    Public Sub Render(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal param1 As Boolean) Implements KListControl.IKListItem.Render
+    Public Sub Render(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal isPressed As Boolean) Implements KListControl.IKListItem.Render
         If BtnImage Is Nothing Then BtnImage = My.Resources.ImagesButton.ses_btn_retry_nor
-        If _SS Then
-            Using p As New Pen(_SC)
+        If _showSeparator Then
+            Using p As New Pen(_separatorColor)
                 g.DrawLine(p, 0, bounds.Y, Par.Width, bounds.Y)
             End Using
         End If
@@ -163,12 +163,12 @@ Public Class ManilaPanelButtonItem
         Pos = New Rectangle(bounds.Right - margin - Btn.Width, bounds.Y + (bounds.Height - Btn.Height) \ 2, Btn.Width, Btn.Height)
         g.DrawImage(BtnImage, Pos, New Rectangle(0, 0, BtnImage.Width, BtnImage.Height), GraphicsUnit.Pixel)
         Dim f As Font = If(fnt, Common.GetButtonsManilaFont(9))
-        Dim s As SizeF = g.MeasureString(_Text, f)
+        Dim s As SizeF = g.MeasureString(_buttonText, f)
         Using b As New SolidBrush(BtnCol)
-            g.DrawString(_Text, f, b, Pos.X + (Pos.Width - s.Width) / 2, Pos.Y + (Pos.Height - s.Height) / 2)
+            g.DrawString(_buttonText, f, b, Pos.X + (Pos.Width - s.Width) / 2, Pos.Y + (Pos.Height - s.Height) / 2)
         End Using
-        s = g.MeasureString(TXT, f)
-        g.DrawString(TXT, f, Brushes.Black, margin, bounds.Y + (bounds.Height - s.Height) / 2)
+        s = g.MeasureString(_text, f)
+        g.DrawString(_text, f, Brushes.Black, margin, bounds.Y + (bounds.Height - s.Height) / 2)
         If fnt Is Nothing Then f.Dispose()
     End Sub
     ''' <summary>

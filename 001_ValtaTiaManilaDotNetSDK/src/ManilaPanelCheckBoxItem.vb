@@ -28,11 +28,11 @@ Public Class ManilaPanelCheckBoxItem
         End Set
     End Property
 
-    Private Switch As Size
+    Private BoxSize As Size
     Private SwitchImage As Image
 
     ''' <summary>
-    ''' A new row is enabled and unchecked, showing the unchecked box, whose size Switch takes.
+    ''' A new row is enabled and unchecked, showing the unchecked box, whose size BoxSize takes.
     ''' </summary>
     Public Sub New()
         _enabled = True
@@ -41,7 +41,7 @@ Public Class ManilaPanelCheckBoxItem
         Else
             SwitchImage = My.Resources.ImagesCheckBox.CS_UnChked_qvga
         End If
-        Switch = SwitchImage.Size
+        BoxSize = SwitchImage.Size
     End Sub
 
     Private diff As Integer
@@ -60,23 +60,23 @@ Public Class ManilaPanelCheckBoxItem
             _enabled = value
         End Set
     End Property
-    Private _SS As Boolean
+    Private _showSeparator As Boolean
     Public Property ShowSeparator() As Boolean
         Get
-            Return _SS
+            Return _showSeparator
         End Get
         Set(ByVal value As Boolean)
-            _SS = value
+            _showSeparator = value
             If Par IsNot Nothing Then Par.Invalidate(Me)
         End Set
     End Property
-    Private _SC As Color
+    Private _separatorColor As Color
     Public Property SeparatorColor() As Color
         Get
-            Return _SC
+            Return _separatorColor
         End Get
         Set(ByVal value As Color)
-            _SC = value
+            _separatorColor = value
             If Par IsNot Nothing Then Par.Invalidate(Me)
         End Set
     End Property
@@ -86,14 +86,14 @@ Public Class ManilaPanelCheckBoxItem
     ''' from it, so taps before the first Render use 0.
     ''' </summary>
     Private Fy As Integer
-    Public Sub Render(ByVal g As Graphics, ByVal bounds As System.Drawing.Rectangle, ByVal param1 As Boolean) Implements KListControl.IKListItem.Render
+    Public Sub Render(ByVal g As Graphics, ByVal bounds As System.Drawing.Rectangle, ByVal isPressed As Boolean) Implements KListControl.IKListItem.Render
         Fy = bounds.Y
         Dim fn As New Font("Helvetica Neue OTS", 9, FontStyle.Regular)
         Dim fn2 As New Font("Helvetica Neue OTS", 7, FontStyle.Regular)
 
         ' Computed once and cached, with 0 meaning not computed yet. VB / yields a Double that
         ' rounds half to even on assignment, e.g. 61/2 - 0 = 30.5 gives 30.
-        If diff = 0 Then diff = bounds.Height / 2 - (Switch.Height / 2)
+        If diff = 0 Then diff = bounds.Height / 2 - (BoxSize.Height / 2)
 
         If img IsNot Nothing Then
             ' Cached from the first image, so a later Image of another height keeps the old
@@ -111,22 +111,22 @@ Public Class ManilaPanelCheckBoxItem
         IA.SetColorKey(Color.Magenta, Color.Magenta)
         Dim Y As Integer = bounds.Y
         ' The separator runs along the row's top edge across the full list width.
-        If _SS Then
-            Using p As New Pen(_SC)
+        If _showSeparator Then
+            Using p As New Pen(_separatorColor)
                 g.DrawLine(p, 0, Y, Par.Width, Y)
             End Using
         End If
         If Common.ScreenIsVGA Then
-            g.DrawString(text1, fn, Brushes.Black, 70, Y + 14)
-            g.DrawString(text2, fn2, Brushes.Black, 70, Y + 42)
+            g.DrawString(_mainText, fn, Brushes.Black, 70, Y + 14)
+            g.DrawString(_secondaryText, fn2, Brushes.Black, 70, Y + 42)
             ' The check box rectangle (right margin 16, or 8 on QVGA, and 41x34 or 21x17) is
             ' repeated in OnMouseDown and OnMouseUp as the hit area, so all three must change
             ' together.
-            g.DrawImage(SwitchImage, New Rectangle(Par.Width - 16 - Switch.Width, bounds.Y + diff, 41, 34), 0, 0, 41, 34, GraphicsUnit.Pixel, IA)
+            g.DrawImage(SwitchImage, New Rectangle(Par.Width - 16 - BoxSize.Width, bounds.Y + diff, 41, 34), 0, 0, 41, 34, GraphicsUnit.Pixel, IA)
         Else
-            g.DrawString(text1, fn, Brushes.Black, 35, Y + 7)
-            g.DrawString(text2, fn2, Brushes.Black, 35, Y + 20)
-            g.DrawImage(SwitchImage, New Rectangle(Par.Width - 8 - Switch.Width, bounds.Y + diff, 21, 17), 0, 0, 21, 17, GraphicsUnit.Pixel, IA)
+            g.DrawString(_mainText, fn, Brushes.Black, 35, Y + 7)
+            g.DrawString(_secondaryText, fn2, Brushes.Black, 35, Y + 20)
+            g.DrawImage(SwitchImage, New Rectangle(Par.Width - 8 - BoxSize.Width, bounds.Y + diff, 21, 17), 0, 0, 21, 17, GraphicsUnit.Pixel, IA)
         End If
         fn.Dispose()
         fn2.Dispose()
@@ -136,14 +136,14 @@ Public Class ManilaPanelCheckBoxItem
     Public Event StatusChanged(ByVal Sender As Object, ByVal Checked As Boolean)
 
     ' Using System.Windows.Forms.Control Is not recommended because of performance issues
-    Private text1 As String
+    Private _mainText As String
     Public Property MainText() As String
         Get
-            Return text1
+            Return _mainText
         End Get
         Set(ByVal value As String)
-            If value = text1 Then Exit Property
-            text1 = value
+            If value = _mainText Then Exit Property
+            _mainText = value
             If (Par IsNot Nothing) Then
                 ' Unlike the other setters, this repaints the whole list rather than just this
                 ' item.
@@ -152,14 +152,14 @@ Public Class ManilaPanelCheckBoxItem
         End Set
     End Property
 
-    Private text2 As String
+    Private _secondaryText As String
     Public Property SecondaryText() As String
         Get
-            Return text2
+            Return _secondaryText
         End Get
         Set(ByVal value As String)
-            If value = text2 Then Exit Property
-            text2 = value
+            If value = _secondaryText Then Exit Property
+            _secondaryText = value
             If (Par IsNot Nothing) Then
                 Par.Invalidate()
             End If
@@ -280,9 +280,9 @@ Public Class ManilaPanelCheckBoxItem
     Public Sub OnMouseDown(ByVal X As Integer, ByVal Y As Integer, ByRef DoScroll As Boolean) Implements KListControl.IKListItem.OnMouseDown
         Dim rct As Rectangle
         If Common.ScreenIsVGA Then
-            rct = New Rectangle(Par.Width - 16 - Switch.Width, Fy + Me.diff, 41, 34)
+            rct = New Rectangle(Par.Width - 16 - BoxSize.Width, Fy + Me.diff, 41, 34)
         Else
-            rct = New Rectangle(Par.Width - 8 - Switch.Width, Fy + Me.diff, 21, 17)
+            rct = New Rectangle(Par.Width - 8 - BoxSize.Width, Fy + Me.diff, 21, 17)
         End If
         If rct.Contains(X, Y) Then
 
@@ -318,9 +318,9 @@ Public Class ManilaPanelCheckBoxItem
         If Not Enabled Then Exit Sub
         Dim rct As Rectangle
         If Common.ScreenIsVGA Then
-            rct = New Rectangle(Par.Width - 16 - Switch.Width, Fy + Me.diff, 41, 34)
+            rct = New Rectangle(Par.Width - 16 - BoxSize.Width, Fy + Me.diff, 41, 34)
         Else
-            rct = New Rectangle(Par.Width - 8 - Switch.Width, Fy + Me.diff, 21, 17)
+            rct = New Rectangle(Par.Width - 8 - BoxSize.Width, Fy + Me.diff, 21, 17)
         End If
         If rct.Contains(X, Y) Then
             ' The toggle goes through Checked so the image updates and StatusChanged fires.

@@ -27,7 +27,7 @@ Public Class ManilaPanelGeneralControlHost
             Par = value
             ' alr makes the Controls.Add run only the first time a non-Nothing parent is assigned.
             If value IsNot Nothing And alr = False Then
-                CType(value, Control).Controls.Add(HostedControl)
+                value.Controls.Add(HostedControl)
                 alr = True
             End If
         End Set
@@ -49,16 +49,16 @@ Public Class ManilaPanelGeneralControlHost
 
     Private Sel As Boolean
 
-    Public Sub Render(ByVal g As Graphics, ByVal bounds As System.Drawing.Rectangle, ByVal param1 As Boolean) Implements IKListItem.Render
+    Public Sub Render(ByVal g As Graphics, ByVal bounds As System.Drawing.Rectangle, ByVal isPressed As Boolean) Implements IKListItem.Render
         If originallocation.X = Integer.MaxValue And originallocation.Y = Integer.MaxValue Then
             If Ctrl IsNot Nothing Then originallocation = Ctrl.Location
         End If
 
         If Ctrl IsNot Nothing Then
-            If param1 = True Then
+            If isPressed = True Then
                 ' originallocation is an offset from the row's corner. For example, a row at (0,
                 ' 120) with offset (5, 8) puts the control at (5, 128). The control only moves
-                ' when param1 is True.
+                ' when isPressed is True.
                 Ctrl.Location = New Point(bounds.X + originallocation.X, bounds.Y + originallocation.Y)
             End If
         End If

@@ -37,32 +37,32 @@ Public Class ManilaPanelItem
         End Set
     End Property
 
-    Dim _SS As Boolean
+    Dim _showSeparator As Boolean
     Public Property ShowSeparator() As Boolean
         Get
-            Return _SS
+            Return _showSeparator
         End Get
         Set(ByVal value As Boolean)
-            _SS = value
+            _showSeparator = value
             ' Only this row is repainted, not the whole list.
             If Not Par Is Nothing Then Par.Invalidate(Me)
         End Set
     End Property
 
-    Dim _SC As Color
+    Dim _separatorColor As Color
     Public Property SeparatorColor() As Color
         Get
-            Return _SC
+            Return _separatorColor
         End Get
         Set(ByVal value As Color)
-            _SC = value
+            _separatorColor = value
             If Not Par Is Nothing Then Par.Invalidate(Me)
         End Set
     End Property
 
     Dim bnds As Rectangle
     Dim diff2 As Integer
-    Public Sub Render(ByVal g As System.Drawing.Graphics, ByVal bounds As System.Drawing.Rectangle, ByVal param1 As Boolean) Implements KListControl.IKListItem.Render
+    Public Sub Render(ByVal g As System.Drawing.Graphics, ByVal bounds As System.Drawing.Rectangle, ByVal isPressed As Boolean) Implements KListControl.IKListItem.Render
 
         ' Kept so OnMouseUp can hit-test against where the row was last drawn.
         bnds = bounds
@@ -83,8 +83,8 @@ Public Class ManilaPanelItem
         Dim sy As Integer = bounds.Y
         ' The separator is drawn along the top edge of the row across the full parent width, so
         ' Parent must be set before a render with ShowSeparator on.
-        If _SS Then
-            Using p As New Pen(_SC)
+        If _showSeparator Then
+            Using p As New Pen(_separatorColor)
                 g.DrawLine(p, 0, sy, Par.Width, sy)
             End Using
         End If
@@ -94,27 +94,27 @@ Public Class ManilaPanelItem
         SF = New Font("Helvetica Neue OTS", 7, FontStyle.Regular)
 
         If Common.ScreenIsVGA = True Then
-            g.DrawString(text1, F, Brushes.Black, 70, sy + 14)
-            g.DrawString(text2, SF, Brushes.Black, 70, sy + 42)
+            g.DrawString(_mainText, F, Brushes.Black, 70, sy + 14)
+            g.DrawString(_secondaryText, SF, Brushes.Black, 70, sy + 42)
         Else ' QVGA
-            g.DrawString(text1, F, Brushes.Black, 35, sy + 7)
-            g.DrawString(text2, SF, Brushes.Black, 35, sy + 20)
+            g.DrawString(_mainText, F, Brushes.Black, 35, sy + 7)
+            g.DrawString(_secondaryText, SF, Brushes.Black, 35, sy + 20)
         End If
         F.Dispose()
         SF.Dispose()
 
     End Sub
 
-    Dim text1, text2 As String
+    Dim _mainText, _secondaryText As String
     Public Property MainText() As String
         Get
-            Return text1
+            Return _mainText
         End Get
         Set(ByVal value As String)
             ' In Visual Basic, Nothing and "" compare equal, so switching between them does not
             ' repaint.
-            If value <> text1 Then
-                text1 = value
+            If value <> _mainText Then
+                _mainText = value
                 If Not Par Is Nothing Then Par.Invalidate()
             End If
         End Set
@@ -122,11 +122,11 @@ Public Class ManilaPanelItem
 
     Public Property SecondaryText() As String
         Get
-            Return text2
+            Return _secondaryText
         End Get
         Set(ByVal value As String)
-            If value <> text2 Then
-                text2 = value
+            If value <> _secondaryText Then
+                _secondaryText = value
                 If Not Par Is Nothing Then Par.Invalidate()
             End If
         End Set
@@ -146,15 +146,15 @@ Public Class ManilaPanelItem
     End Property
 
 #Region "IDisposable Support"
-    Private y As Integer
+    Private _yIndex As Integer
     Private disposedValue As Boolean
 
     Property YIndex() As Integer Implements KListControl.IKListItem.YIndex
         Get
-            Return y
+            Return _yIndex
         End Get
         Set(ByVal value As Integer)
-            y = value
+            _yIndex = value
         End Set
     End Property
 

@@ -43,48 +43,48 @@ Public Class ManilaPanelOnOffItem
         End Set
     End Property
 
-    Dim _SS As Boolean
+    Dim _showSeparator As Boolean
     Public Property ShowSeparator() As Boolean
         Get
-            Return _SS
+            Return _showSeparator
         End Get
         Set(ByVal value As Boolean)
-            _SS = value
+            _showSeparator = value
             If Not Par Is Nothing Then Par.Invalidate(Me)
         End Set
     End Property
 
-    Dim _SC As Color
+    Dim _separatorColor As Color
     Public Property SeparatorColor() As Color
         Get
-            Return _SC
+            Return _separatorColor
         End Get
         Set(ByVal value As Color)
-            _SC = value
+            _separatorColor = value
             If Not Par Is Nothing Then Par.Invalidate(Me)
         End Set
     End Property
 
     Dim diff As Integer
     Dim diff2 As Integer
-    Dim Switch As Size
+    Dim SwitchSize As Size
 
     ''' <summary>
-    ''' A new row is enabled and shows the switch of its starting status, whose size Switch takes.
+    ''' A new row is enabled and shows the switch of its starting status, whose size SwitchSize takes.
     ''' </summary>
     Public Sub New()
         _enabled = True
-        SetStatusCore(ret)
-        Switch = SwitchImage.Size
+        SetStatusCore(_status)
+        SwitchSize = SwitchImage.Size
     End Sub
     Private Fy As Integer
-    Public Sub Render(ByVal g As System.Drawing.Graphics, ByVal bounds As System.Drawing.Rectangle, ByVal param1 As Boolean) Implements KListControl.IKListItem.Render
+    Public Sub Render(ByVal g As System.Drawing.Graphics, ByVal bounds As System.Drawing.Rectangle, ByVal isPressed As Boolean) Implements KListControl.IKListItem.Render
 
         ' The row top from the last render. The mouse handlers build the switch hit area from it.
         Fy = bounds.Y
 
         ' Computed once on the first render, like diff2 below.
-        If diff = 0 Then diff = bounds.Height / 2 - Switch.Height / 2
+        If diff = 0 Then diff = bounds.Height / 2 - SwitchSize.Height / 2
 
         If Not img Is Nothing Then
             If diff2 = 0 Then diff2 = bounds.Height / 2 - img.Height / 2
@@ -96,8 +96,8 @@ Public Class ManilaPanelOnOffItem
         End If
 
         Dim sy As Integer = bounds.Y
-        If _SS Then
-            Using p As New Pen(_SC)
+        If _showSeparator Then
+            Using p As New Pen(_separatorColor)
                 g.DrawLine(p, 0, sy, Par.Width, sy)
             End Using
         End If
@@ -107,15 +107,15 @@ Public Class ManilaPanelOnOffItem
         SF = New Font("Helvetica Neue OTS", 7, FontStyle.Regular)
 
         If Common.ScreenIsVGA = True Then
-            g.DrawString(text1, F, Brushes.Black, 70, sy + 14)
-            g.DrawString(text2, SF, Brushes.Black, 70, sy + 42)
+            g.DrawString(_mainText, F, Brushes.Black, 70, sy + 14)
+            g.DrawString(_secondaryText, SF, Brushes.Black, 70, sy + 42)
             ' The right margin is 16 on VGA and 8 on QVGA. The hit rectangles in OnMouseDown and
             ' OnMouseUp use the same position and must be kept in step with it.
-            g.DrawImage(SwitchImage, Par.Width - 16 - Switch.Width, bounds.Y + diff)
+            g.DrawImage(SwitchImage, Par.Width - 16 - SwitchSize.Width, bounds.Y + diff)
         Else ' QVGA
-            g.DrawString(text1, F, Brushes.Black, 35, sy + 7)
-            g.DrawString(text2, SF, Brushes.Black, 35, sy + 20)
-            g.DrawImage(SwitchImage, Par.Width - 8 - Switch.Width, bounds.Y + diff)
+            g.DrawString(_mainText, F, Brushes.Black, 35, sy + 7)
+            g.DrawString(_secondaryText, SF, Brushes.Black, 35, sy + 20)
+            g.DrawImage(SwitchImage, Par.Width - 8 - SwitchSize.Width, bounds.Y + diff)
         End If
         F.Dispose()
         SF.Dispose()
@@ -131,25 +131,25 @@ Public Class ManilaPanelOnOffItem
         RaiseEvent StatusChanged(Stat)
     End Sub
 
-    Dim text1, text2 As String
+    Dim _mainText, _secondaryText As String
     Public Property MainText() As String
         Get
-            Return text1
+            Return _mainText
         End Get
         Set(ByVal value As String)
-            If value <> text1 Then
-                text1 = value
+            If value <> _mainText Then
+                _mainText = value
                 If Not Par Is Nothing Then Par.Invalidate(Me)
             End If
         End Set
     End Property
     Public Property SecondaryText() As String
         Get
-            Return text2
+            Return _secondaryText
         End Get
         Set(ByVal value As String)
-            If value <> text2 Then
-                text2 = value
+            If value <> _secondaryText Then
+                _secondaryText = value
                 If Not Par Is Nothing Then Par.Invalidate
             End If
         End Set
@@ -168,16 +168,16 @@ Public Class ManilaPanelOnOffItem
     End Property
 
 #Region "IDisposable Support"
-    Private y As Integer
+    Private _yIndex As Integer
     Private disposedValue As Boolean
     Private _enabled As Boolean
 
     Property YIndex() As Integer Implements KListControl.IKListItem.YIndex
         Get
-            Return y
+            Return _yIndex
         End Get
         Set(ByVal value As Integer)
-            y = value
+            _yIndex = value
         End Set
     End Property
 
@@ -265,9 +265,9 @@ Public Class ManilaPanelOnOffItem
         If Common.ScreenIsVGA Then
             ' The hit area is 90x59 on VGA and 45x30 on QVGA, starting at the switch's drawn
             ' position.
-            r = New Rectangle(Par.Width - 16 - Switch.Width, Fy + diff, 90, 59)
+            r = New Rectangle(Par.Width - 16 - SwitchSize.Width, Fy + diff, 90, 59)
         Else
-            r = New Rectangle(Par.Width - 8 - Switch.Width, Fy + diff, 29 + 16, 30)
+            r = New Rectangle(Par.Width - 8 - SwitchSize.Width, Fy + diff, 29 + 16, 30)
         End If
         If r.Contains(X, Y) Then
             ' Stops the list from scrolling so the press stays on the switch.
@@ -296,17 +296,17 @@ Public Class ManilaPanelOnOffItem
         End If
     End Sub
 
-    Dim ret As Status
+    Dim _status As Status
     Public Property CurrentStatus As Status
         Get
             ' The backing value starts as On, the enum's zero member. Assigning On before any
             ' other value therefore returns early; the constructor has loaded its image.
-            Return ret
+            Return _status
         End Get
         Set(ByVal value As Status)
-            If value = ret Then Exit Property
+            If value = _status Then Exit Property
             'Handle the change of status of the switch
-            ret = value
+            _status = value
             SetStatusCore(value)
             RaiseEvent StatusChanged(value)
         End Set
@@ -315,9 +315,9 @@ Public Class ManilaPanelOnOffItem
     Public Sub OnMouseUp(ByVal X As Integer, ByVal Y As Integer, ByVal IsSamePoint As Boolean) Implements KListControl.IKListItem.OnMouseUp
         Dim r As Rectangle
         If Common.ScreenIsVGA Then
-            r = New Rectangle(Par.Width - 16 - Switch.Width, Fy + diff, 90, 59)
+            r = New Rectangle(Par.Width - 16 - SwitchSize.Width, Fy + diff, 90, 59)
         Else
-            r = New Rectangle(Par.Width - 8 - Switch.Width, Fy + diff, 29 + 16, 30)
+            r = New Rectangle(Par.Width - 8 - SwitchSize.Width, Fy + diff, 29 + 16, 30)
         End If
         If r.Contains(X, Y) Then
             If Enabled = False Then Exit Sub
@@ -332,7 +332,7 @@ Public Class ManilaPanelOnOffItem
         Else
             ' Restores the image for the current status, undoing a pressed image when the finger
             ' is lifted outside the switch.
-            SetStatusCore(ret)
+            SetStatusCore(_status)
             ' Only a tap without movement on the row counts as a click.
             If IsSamePoint Then
                 RaiseEvent OnClick(Me)

@@ -62,7 +62,7 @@ Public Class ManilaPanelSeparatorItem
         End Set
     End Property
 
-    Public Sub Render(ByVal g As System.Drawing.Graphics, ByVal bounds As System.Drawing.Rectangle, ByVal param1 As Boolean) Implements ValtaTia.ManilaDotNetSDK.KListControl.IKListItem.Render
+    Public Sub Render(ByVal g As System.Drawing.Graphics, ByVal bounds As System.Drawing.Rectangle, ByVal isPressed As Boolean) Implements ValtaTia.ManilaDotNetSDK.KListControl.IKListItem.Render
         ' Draw small line
         Dim i As System.Drawing.Image
         ' A 480-wide screen no taller than 320 uses the QVGA image; other 480-wide screens use the
@@ -94,13 +94,13 @@ Public Class ManilaPanelSeparatorItem
         g.DrawString(_Text, fnt, Brushes.Black, 10, y + bounds.Y)
     End Sub
 
-    Dim _y As Integer = 0
+    Dim _yIndex As Integer = 0
     Public Property YIndex() As Integer Implements KListControl.IKListItem.YIndex
         Get
-            Return _y
+            Return _yIndex
         End Get
         Set(ByVal value As Integer)
-            _y = value
+            _yIndex = value
         End Set
     End Property
 

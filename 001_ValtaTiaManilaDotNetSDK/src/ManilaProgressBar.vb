@@ -15,8 +15,8 @@ Public Class ManilaProgressBar
     Public FullIMG As Bitmap = My.Resources.ImagesProgressBar.CS_PG_Full
     Public EMPTYIMG As Bitmap = My.Resources.ImagesProgressBar.CS_PG_Empty
 
-    Private HidedRender As Bitmap
-    Private GG As Graphics
+    Private backBuffer As Bitmap
+    Private bufferGraphics As Graphics
 
     Public Sub New()
 
@@ -67,17 +67,17 @@ Public Class ManilaProgressBar
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
         ' Draw the progress bar, based on the control..
 
-        If HidedRender Is Nothing OrElse GG Is Nothing Then
-            HidedRender = New Bitmap(Width, Height)
-            If Not GG Is Nothing Then GG.Dispose()
-            GG = Graphics.FromImage(HidedRender)
+        If backBuffer Is Nothing OrElse bufferGraphics Is Nothing Then
+            backBuffer = New Bitmap(Width, Height)
+            If Not bufferGraphics Is Nothing Then bufferGraphics.Dispose()
+            bufferGraphics = Graphics.FromImage(backBuffer)
         End If
 
-        GG.DrawImage(EMPTYIMG, ClientRectangle, New Rectangle(0, 0, EMPTYIMG.Width, EMPTYIMG.Height), GraphicsUnit.Pixel)
+        bufferGraphics.DrawImage(EMPTYIMG, ClientRectangle, New Rectangle(0, 0, EMPTYIMG.Width, EMPTYIMG.Height), GraphicsUnit.Pixel)
 
         ' Equal limits leave no range to divide by, so the fill is skipped and the empty bar shown.
         If Maximum_ - Minimum_ = 0 Then
-            e.Graphics.DrawImage(HidedRender, 0, 0)
+            e.Graphics.DrawImage(backBuffer, 0, 0)
             Exit Sub
         End If
 
@@ -86,9 +86,9 @@ Public Class ManilaProgressBar
         Dim len As Integer = Width * p
 
         ' The whole full image is scaled into the filled width rather than cropped.
-        GG.DrawImage(FullIMG, New Rectangle(0, 0, len, Height), New Rectangle(0, 0, FullIMG.Width, FullIMG.Height), GraphicsUnit.Pixel)
+        bufferGraphics.DrawImage(FullIMG, New Rectangle(0, 0, len, Height), New Rectangle(0, 0, FullIMG.Width, FullIMG.Height), GraphicsUnit.Pixel)
 
-        e.Graphics.DrawImage(HidedRender, 0, 0)
+        e.Graphics.DrawImage(backBuffer, 0, 0)
 
     End Sub
 
@@ -97,10 +97,10 @@ Public Class ManilaProgressBar
 
         ' The buffer must match the control size, so it is rebuilt on every resize together with
         ' its Graphics.
-        If Not GG Is Nothing Then GG.Dispose()
-        If Not HidedRender Is Nothing Then HidedRender.Dispose()
-        HidedRender = New Bitmap(Width, Height)
-        GG = Graphics.FromImage(HidedRender)
+        If Not bufferGraphics Is Nothing Then bufferGraphics.Dispose()
+        If Not backBuffer Is Nothing Then backBuffer.Dispose()
+        backBuffer = New Bitmap(Width, Height)
+        bufferGraphics = Graphics.FromImage(backBuffer)
     End Sub
 
 End Class

@@ -50,9 +50,9 @@ Friend Class RecordingRow
     Public Up As Point?
     Public UpIsSamePoint As Boolean
 
-    Public Sub Render(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal param1 As Boolean) Implements KListControl.IKListItem.Render
+    Public Sub Render(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal isPressed As Boolean) Implements KListControl.IKListItem.Render
         Rendered = bounds
-        RenderedPressed = param1
+        RenderedPressed = isPressed
     End Sub
 
     Public Sub OnMouseDown(ByVal X As Integer, ByVal Y As Integer, ByRef DoScroll As Boolean) Implements KListControl.IKListItem.OnMouseDown
