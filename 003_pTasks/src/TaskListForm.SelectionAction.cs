@@ -3,7 +3,7 @@ public sealed partial class TaskListForm
     /// <summary>
     /// What the selected tasks are picked for.
     /// </summary>
-    public enum ai
+    public enum SelectionAction
     {
         DeleteTasks,
         ChangeCategories,

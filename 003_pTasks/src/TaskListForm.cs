@@ -15,7 +15,7 @@ using System.Windows.Forms;
         private ManilaHeader header;
 
 
-        public ai Mode;
+        public SelectionAction Mode;
         private int itemIndex;
         private int taskCount;
         private List<Task> selectedTasks;
@@ -59,8 +59,8 @@ using System.Windows.Forms;
 				{
 					switch (Mode)
 					{
-						case ai.DeleteTasks: this.DeleteSelectedTasks(); break;
-						case ai.ChangeCategories: this.ChangeSelectedCategories(); break;
+						case SelectionAction.DeleteTasks: this.DeleteSelectedTasks(); break;
+						case SelectionAction.ChangeCategories: this.ChangeSelectedCategories(); break;
 					}
 				}
 
@@ -122,8 +122,8 @@ using System.Windows.Forms;
         {
             switch (this.Mode)
             {
-                case ai.DeleteTasks: this.header.Text = StringTable.GetString(843170040); break;
-				case ai.ChangeCategories: this.header.Text = StringTable.GetString(843171595); break;
+                case SelectionAction.DeleteTasks: this.header.Text = StringTable.GetString(843170040); break;
+				case SelectionAction.ChangeCategories: this.header.Text = StringTable.GetString(843171595); break;
             }
 
             this.listControl.Clear();

@@ -178,9 +178,9 @@ public sealed class TaskListForm3 : Form
         this.menuItem21.Text = "Actioned on";
         this.menuItem21.Click += new System.EventHandler((Object s, EventArgs args) =>
             {
-                TaskListForm frmActionDate = new TaskListForm();
-                frmActionDate.Mode = TaskListForm.ai.DeleteTasks;
-                ShowForm(frmActionDate, true);
+                TaskListForm selectForm = new TaskListForm();
+                selectForm.Mode = TaskListForm.SelectionAction.DeleteTasks;
+                ShowForm(selectForm, true);
             });
         //
         // menuItem22
@@ -188,9 +188,9 @@ public sealed class TaskListForm3 : Form
         this.menuItem22.Text = "Due on";
         this.menuItem22.Click += new System.EventHandler((Object s, EventArgs args) =>
             {
-                TaskListForm frmActionDate = new TaskListForm();
-                frmActionDate.Mode = TaskListForm.ai.ChangeCategories;
-                ShowForm(frmActionDate, true);
+                TaskListForm selectForm = new TaskListForm();
+                selectForm.Mode = TaskListForm.SelectionAction.ChangeCategories;
+                ShowForm(selectForm, true);
             });
         //
         // menuItem4

@@ -112,14 +112,14 @@ public class MainFormTests
     public void TheSelectedTasksAreDeletedOrGivenANewCategoryOnceConfirmed()
     {
         Fresh.Start(Fresh.NewTask("a"), Fresh.NewTask("b"), Fresh.NewTask("c"));
-        TaskListForm form = new TaskListForm { Mode = TaskListForm.ai.DeleteTasks };
+        TaskListForm form = new TaskListForm { Mode = TaskListForm.SelectionAction.DeleteTasks };
         Private.Call(form, "OnFormLoad", null, EventArgs.Empty);
         Rows(Private.Get<KListControl>(form, "listControl")).Single(r => r.SourceTask.Subject == "a").Checked = true;
         Answer.Next(Answer.Press(State.GuiText.YesButtonText));
         Private.Get<MenuItem>(form, "menuSelect").PerformClick();
         Assert.Equal(new[] { "b", "c" }, Fresh.Stored().Select(t => t.Subject));
 
-        form = new TaskListForm { Mode = TaskListForm.ai.ChangeCategories };
+        form = new TaskListForm { Mode = TaskListForm.SelectionAction.ChangeCategories };
         Private.Call(form, "OnFormLoad", null, EventArgs.Empty);
         Rows(Private.Get<KListControl>(form, "listControl")).Single(r => r.SourceTask.Subject == "c").Checked = true;
         Answer.Next(Answer.Press(State.GuiText.YesButtonText), f =>
