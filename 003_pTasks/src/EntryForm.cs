@@ -9,15 +9,15 @@ using Microsoft.WindowsCE.Forms;
 public sealed class EntryForm : Form
 {
     // Metodi
-    public EntryForm(string nt)
+    public EntryForm(string text)
     {
         this.InitializeComponent();
-        UiTranslator.TranslateControl(this.mainMenu);
-        this.mainMenu.Text = pTasks.State.GuiText.sc;
+        UiTranslator.TranslateControl(this.header);
+        this.header.Text = pTasks.State.GuiText.NotesTitleText;
         ExtraControlsHelper.InitExtraControl(this.textBox);
         // ResultText is seeded with the incoming text so that Cancel leaves the original value in
         // place.
-        this.textBox.Text = ResultText = nt;
+        this.textBox.Text = ResultText = text;
     }
 
 
@@ -39,9 +39,9 @@ public sealed class EntryForm : Form
         this.menu = new System.Windows.Forms.MainMenu();
         this.menuItemOK = new System.Windows.Forms.MenuItem();
         this.menuItemCancel = new System.Windows.Forms.MenuItem();
-        this.mainMenu = new ValtaTia.ManilaDotNetSDK.ManilaHeader();
-        this.daNascondere = new System.Windows.Forms.Panel();
-        this.day = new Microsoft.WindowsCE.Forms.InputPanel(this.components);
+        this.header = new ValtaTia.ManilaDotNetSDK.ManilaHeader();
+        this.keyboardSpacer = new System.Windows.Forms.Panel();
+        this.inputPanel = new Microsoft.WindowsCE.Forms.InputPanel(this.components);
         this.textBox = new System.Windows.Forms.TextBox();
         this.dummyTextBox = new System.Windows.Forms.TextBox();
 
@@ -54,7 +54,7 @@ public sealed class EntryForm : Form
         this.menuItemOK.Click += new System.EventHandler((x, a) =>
         {
             this.dummyTextBox.Focus();
-            this.day.Enabled = false;
+            this.inputPanel.Enabled = false;
             ResultText = textBox.Text;
             this.Close();
         });
@@ -62,20 +62,20 @@ public sealed class EntryForm : Form
         this.menuItemCancel.Text = StringTable.GetString(843170561);
         this.menuItemCancel.Click += new System.EventHandler(this.CancelClick);
 
-        this.mainMenu.Dock = System.Windows.Forms.DockStyle.Top;
-        this.mainMenu.Location = new System.Drawing.Point(0, 0);
-        this.mainMenu.Name = StringTable.GetString(843170627);
-        this.mainMenu.Size = new System.Drawing.Size(480, 58);
+        this.header.Dock = System.Windows.Forms.DockStyle.Top;
+        this.header.Location = new System.Drawing.Point(0, 0);
+        this.header.Name = StringTable.GetString(843170627);
+        this.header.Size = new System.Drawing.Size(480, 58);
 
-        this.daNascondere.Dock = System.Windows.Forms.DockStyle.Bottom;
-        this.daNascondere.Location = new System.Drawing.Point(0, 472);
-        this.daNascondere.Name = StringTable.GetString(843173076);
-        this.daNascondere.Size = new System.Drawing.Size(480, 64);
-        this.daNascondere.Visible = false;
+        this.keyboardSpacer.Dock = System.Windows.Forms.DockStyle.Bottom;
+        this.keyboardSpacer.Location = new System.Drawing.Point(0, 472);
+        this.keyboardSpacer.Name = StringTable.GetString(843173076);
+        this.keyboardSpacer.Size = new System.Drawing.Size(480, 64);
+        this.keyboardSpacer.Visible = false;
 
         // input
-        this.day.Enabled = true;
-        this.day.EnabledChanged += new System.EventHandler((x, y) =>
+        this.inputPanel.Enabled = true;
+        this.inputPanel.EnabledChanged += new System.EventHandler((x, y) =>
         {
             UpdateKeyboardSpacer();
         });
@@ -92,7 +92,7 @@ public sealed class EntryForm : Form
         this.textBox.GotFocus += new System.EventHandler(this.TextBoxGotFocus);
         this.textBox.LostFocus += new System.EventHandler((x, y) =>
         {
-            day.Enabled = false;
+            inputPanel.Enabled = false;
         });
 
         // dummyTextBox
@@ -108,8 +108,8 @@ public sealed class EntryForm : Form
         base.ClientSize = new System.Drawing.Size(480, 536);
         base.ControlBox = false;
         base.Controls.Add(this.textBox);
-        base.Controls.Add(this.daNascondere);
-        base.Controls.Add(this.mainMenu);
+        base.Controls.Add(this.keyboardSpacer);
+        base.Controls.Add(this.header);
         base.Controls.Add(this.dummyTextBox);
         base.Location = new System.Drawing.Point(0, 52);
         base.Menu = this.menu;
@@ -121,11 +121,11 @@ public sealed class EntryForm : Form
 
     private MenuItem menuItemOK;
 
-    private ValtaTia.ManilaDotNetSDK.ManilaHeader mainMenu;
+    private ValtaTia.ManilaDotNetSDK.ManilaHeader header;
 
-    private Panel daNascondere;
+    private Panel keyboardSpacer;
 
-    private Microsoft.WindowsCE.Forms.InputPanel day;
+    private Microsoft.WindowsCE.Forms.InputPanel inputPanel;
 
     private TextBox textBox;
 
@@ -138,14 +138,14 @@ public sealed class EntryForm : Form
         base.SuspendLayout();
         // The bottom panel reserves the keyboard's height, so the filled text box shrinks and is
         // not hidden behind the input panel.
-        this.daNascondere.Visible = this.day.Enabled;
-        this.daNascondere.Height = this.day.Bounds.Height;
+        this.keyboardSpacer.Visible = this.inputPanel.Enabled;
+        this.keyboardSpacer.Height = this.inputPanel.Bounds.Height;
         base.ResumeLayout();
     }
 
     private void TextBoxGotFocus(object sender, System.EventArgs e)
     {
-        this.day.Enabled = true;
+        this.inputPanel.Enabled = true;
     }
 
     private void CancelClick(object sender, System.EventArgs e)
@@ -153,7 +153,7 @@ public sealed class EntryForm : Form
         // Focus moves to the dummy box first so the text box loses focus before the keyboard is
         // switched off and the form closes.
         this.dummyTextBox.Focus();
-        this.day.Enabled = false;
+        this.inputPanel.Enabled = false;
         base.Close();
     }
 }

@@ -35,16 +35,16 @@ public sealed class GuiTextStrings
 	public string SaveText = UiTranslator.Translate(StringTable.GetString(843173019));
 	public string LoadText = UiTranslator.Translate(StringTable.GetString(843173056));
 
-	public string sc = UiTranslator.Translate("Notes");
-	public string sj = UiTranslator.Translate("notes");
-	public string tb = UiTranslator.Translate("reminder");
-	public string ry = UiTranslator.Translate("Mark this task as complete?");
+	public string NotesTitleText = UiTranslator.Translate("Notes");
+	public string NotesIndicatorText = UiTranslator.Translate("notes");
+	public string ReminderIndicatorText = UiTranslator.Translate("reminder");
+	public string MarkCompleteQuestion = UiTranslator.Translate("Mark this task as complete?");
 	public string Value = UiTranslator.Translate("Value");
 	public string HiddenCategories = UiTranslator.Translate("Hidden categories");
 	public string ShownCategories = UiTranslator.Translate("Shown categories");
 	public string RestartMessage = UiTranslator.Translate("The new language shows after a restart");
 	public string RestartPersonalise = UiTranslator.Translate("Keep personalising");
-	public string RestartCancel = UiTranslator.Translate("Restart now");
+	public string RestartNow = UiTranslator.Translate("Restart now");
 	public string Credit = UiTranslator.Translate("Translated by the pTasks translators");
 	public string Website = UiTranslator.Translate("Website");
 	public string ENTER_TASK = UiTranslator.Translate("New task");
@@ -54,7 +54,7 @@ public sealed class GuiTextStrings
 	public string DueDateOnTask = UiTranslator.Translate("Due date");
 	public string HasAnError = UiTranslator.Translate(" starts after it is due");
 	public string SaveTask = UiTranslator.Translate("Save task");
-	public string HasHasChanged = UiTranslator.Translate(" has changed. Save the changes?");
+	public string HasChanged = UiTranslator.Translate(" has changed. Save the changes?");
 
 
 	public GuiTextStrings() {}

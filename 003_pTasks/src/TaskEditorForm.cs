@@ -682,7 +682,7 @@ public sealed class TaskEditorForm : Form
     private static bool IsDirtyRecordConfirmed()
     {
         ManilaMessageBoxHelper.Result result = MessageBoxes.ShowMessageBox(State.GuiText.SaveTask,
-                                    "Task" + State.GuiText.HasHasChanged,
+                                    "Task" + State.GuiText.HasChanged,
                                     State.GuiText.YesButtonText,
                                     State.GuiText.NoButtonText);
 

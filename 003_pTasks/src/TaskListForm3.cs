@@ -755,16 +755,16 @@ public sealed class TaskListForm3 : Form
     /// <summary>
     /// Offers to restart the program when the interface language has changed.
     /// </summary>
-    private void ShowLanguage(Settings.SettingLanguage l)
+    private void ShowLanguage(Settings.SettingLanguage previousLanguage)
     {
-        if (State.Settings.InterfaceLanguage != l)
+        if (State.Settings.InterfaceLanguage != previousLanguage)
         {
-            ValtaTia.ManilaDotNetSDK.ManilaMessageBoxHelper.Result iStart;
+            ValtaTia.ManilaDotNetSDK.ManilaMessageBoxHelper.Result answer;
 
             // Only the second button of the message box starts the restart.
-            iStart = MessageBoxes.ShowMessageBox(State.GuiText.RestartMessage, "Settings5.txt", State.GuiText.RestartPersonalise, State.GuiText.RestartCancel);
+            answer = MessageBoxes.ShowMessageBox(State.GuiText.RestartMessage, "Settings5.txt", State.GuiText.RestartPersonalise, State.GuiText.RestartNow);
 
-            if (iStart == ValtaTia.ManilaDotNetSDK.ManilaMessageBoxHelper.Result.Button2)
+            if (answer == ValtaTia.ManilaDotNetSDK.ManilaMessageBoxHelper.Result.Button2)
             {
                 ProcessStartInfo processStartInfo = new ProcessStartInfo();
                 // The helper executable is started from the program directory just before this

@@ -55,12 +55,12 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
     // With importance icons on, both lines shift right by the icon offset before scaling; for
     // example on a non-VGA screen an icon offset of 40 and a line offset of 10 give x = 0.5 * 50 =
     // 25.
-    float num = scale * ((pTasks.State.Settings.ImportanceIconsShow ? pTasks.State.Settings.ImportanceIconsTextOffset + pTasks.State.Settings.Line1OffsetX : pTasks.State.Settings.Line1OffsetX));
-    float num2 = scale * ((pTasks.State.Settings.ImportanceIconsShow ? pTasks.State.Settings.ImportanceIconsTextOffset + pTasks.State.Settings.Line2OffsetX : pTasks.State.Settings.Line2OffsetX));
-    float y = rect.Y + scale * ((float)pTasks.State.Settings.Line1OffsetY);
-    float y2 = rect.Y + scale * ((float)pTasks.State.Settings.Line2OffsetY);
-    graphics.DrawString (line1Text, line1Font, textBrush, num, y);
-    graphics.DrawString (line2Text, line2Font, textBrush, num2, y2);
+    float line1X = scale * ((pTasks.State.Settings.ImportanceIconsShow ? pTasks.State.Settings.ImportanceIconsTextOffset + pTasks.State.Settings.Line1OffsetX : pTasks.State.Settings.Line1OffsetX));
+    float line2X = scale * ((pTasks.State.Settings.ImportanceIconsShow ? pTasks.State.Settings.ImportanceIconsTextOffset + pTasks.State.Settings.Line2OffsetX : pTasks.State.Settings.Line2OffsetX));
+    float line1Y = rect.Y + scale * pTasks.State.Settings.Line1OffsetY;
+    float line2Y = rect.Y + scale * pTasks.State.Settings.Line2OffsetY;
+    graphics.DrawString (line1Text, line1Font, textBrush, line1X, line1Y);
+    graphics.DrawString (line2Text, line2Font, textBrush, line2X, line2Y);
 
     if (pTasks.State.Settings.ImportanceIconsShow)
       DrawImportanceIcon (graphics, rect);
@@ -80,7 +80,7 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
     // Taps on a disabled row do nothing at all.
     if (!base.Enabled)
       return;
-    Rectangle rectangle = new Rectangle ((int)(((Control)base.Parent).Width - ((Control)base.Parent).Width * 0.3), bounds.Y, (int)(((Control)base.Parent).Width * 0.3), base.Height);
+    Rectangle rectangle = new Rectangle ((int)(base.Parent.Width - base.Parent.Width * 0.3), bounds.Y, (int)(base.Parent.Width * 0.3), base.Height);
 
     // Both actions need CanToggleComplete; without it a tap neither toggles nor opens details.
     if (clicked && CanToggleComplete) {
@@ -118,11 +118,11 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
     if (urgentBrush != null)
       return;
 
-    urgentBrush = new SolidBrush (Color.FromArgb ((int)pTasks.State.Settings.ColorUrgent));
-    overdueBrush = new SolidBrush (Color.FromArgb ((int)pTasks.State.Settings.ColorOverdue));
-    nonUrgentBrush = new SolidBrush (Color.FromArgb ((int)pTasks.State.Settings.ColorNonUrgent));
+    urgentBrush = new SolidBrush (Color.FromArgb (pTasks.State.Settings.ColorUrgent));
+    overdueBrush = new SolidBrush (Color.FromArgb (pTasks.State.Settings.ColorOverdue));
+    nonUrgentBrush = new SolidBrush (Color.FromArgb (pTasks.State.Settings.ColorNonUrgent));
 
-    separatorPen = new Pen (Color.FromArgb ((int)pTasks.State.Settings.ColorSeparator));
+    separatorPen = new Pen (Color.FromArgb (pTasks.State.Settings.ColorSeparator));
     }
 
   /// <summary>
@@ -178,9 +178,9 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
     if (pTasks.State.Settings.ShowDueLine2)
       line2Text += FormatDueDate ();
     if (pTasks.State.Settings.IndicateBodyText)
-      line2Text += (SourceTask.Body.Length > 0 ? StringTable.GetString(843170845) + pTasks.State.GuiText.sj + StringTable.GetString(843170837) : string.Empty);
+      line2Text += (SourceTask.Body.Length > 0 ? StringTable.GetString(843170845) + pTasks.State.GuiText.NotesIndicatorText + StringTable.GetString(843170837) : string.Empty);
     if (pTasks.State.Settings.IndicateReminder)
-      line2Text += (SourceTask.ReminderSet ? StringTable.GetString(843170845) + pTasks.State.GuiText.tb + StringTable.GetString(843170837) : string.Empty);
+      line2Text += (SourceTask.ReminderSet ? StringTable.GetString(843170845) + pTasks.State.GuiText.ReminderIndicatorText + StringTable.GetString(843170837) : string.Empty);
     }
 
   /// <summary>
@@ -249,7 +249,7 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
     // Magenta pixels are treated as transparent.
     imageAttr.SetColorKey (Color.Magenta, Color.Magenta);
     // The box is centred vertically and inset 10 VGA pixels from the right edge.
-    Rectangle rectangle = new Rectangle ((int)(rect.Width - image.Width - scale * 10f), (int)(rect.Y + (rect.Height - image.Height) / 2), image.Width, image.Height);
+    Rectangle rectangle = new Rectangle ((int)(rect.Width - image.Width - scale * 10f), rect.Y + (rect.Height - image.Height) / 2, image.Width, image.Height);
     graphics.DrawImage (image, rectangle, 0, 0, image.Width, image.Height, GraphicsUnit.Pixel, imageAttr);
     imageAttr.Dispose ();
     }
@@ -257,28 +257,28 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
   void DrawImportanceIcon (Graphics graphics, Rectangle rect)
 
   {
-    int num = (int)(scale * pTasks.State.Settings.ImportanceIconsOffsetX);
-    int num2 = (int)((double)rect.Y + scale * pTasks.State.Settings.ImportanceIconsOffsetY);
+    int iconX = (int)(scale * pTasks.State.Settings.ImportanceIconsOffsetX);
+    int iconY = (int)((double)rect.Y + scale * pTasks.State.Settings.ImportanceIconsOffsetY);
     // Normal importance draws no icon.
     switch (SourceTask.Importance) {
     default:
       return;
 
     case Importance.High:
-      graphics.DrawImage (ImageResources.GetIconHigh (), new Rectangle (num, num2, (int)(double)(((Image)ImageResources.GetIconHigh()).Width * scale), (int)(double)(((Image)ImageResources.GetIconHigh()).Height * scale)), new Rectangle (0, 0, ((Image)ImageResources.GetIconHigh()).Width, ((Image)ImageResources.GetIconHigh()).Height), GraphicsUnit.Pixel);
+      graphics.DrawImage (ImageResources.GetIconHigh (), new Rectangle (iconX, iconY, (int)(ImageResources.GetIconHigh().Width * scale), (int)(ImageResources.GetIconHigh().Height * scale)), new Rectangle (0, 0, ImageResources.GetIconHigh().Width, ImageResources.GetIconHigh().Height), GraphicsUnit.Pixel);
       break;
 
     case Importance.Low:
-      graphics.DrawImage (ImageResources.GetIconLow (), new Rectangle (num, num2, (int)(double)(((Image)ImageResources.GetIconLow()).Width * scale), (int)(double)(((Image)ImageResources.GetIconLow()).Height * scale)), new Rectangle (0, 0, ((Image)ImageResources.GetIconLow()).Width, ((Image)ImageResources.GetIconLow()).Height), GraphicsUnit.Pixel);
+      graphics.DrawImage (ImageResources.GetIconLow (), new Rectangle (iconX, iconY, (int)(ImageResources.GetIconLow().Width * scale), (int)(ImageResources.GetIconLow().Height * scale)), new Rectangle (0, 0, ImageResources.GetIconLow().Width, ImageResources.GetIconLow().Height), GraphicsUnit.Pixel);
       break;
       }
     }
 
-  static void MarkComplete (Task row)
+  static void MarkComplete (Task task)
 
   {
-    row.Complete = true;
-    row.Update ();
+    task.Complete = true;
+    task.Update ();
     pTasks.State.frmMain.RefreshTasks ();
     }
 
@@ -291,24 +291,24 @@ public sealed class TaskListItem : ManilaPanelCheckBoxItem, KListControl.IKListI
   {
     if (IsReadOnly)
       return;
-    TaskListItem pOTaskListItem = (TaskListItem)sender;
+    TaskListItem item = (TaskListItem)sender;
     // IsUpdating guards against re-entry while the checked state is being reset below.
-    if (pOTaskListItem.IsUpdating)
+    if (item.IsUpdating)
       return;
-    Task pOTask = pOTaskListItem.SourceTask;
-    if (pOTask.Complete) {
-      MarkComplete (pOTask);
+    Task task = item.SourceTask;
+    if (task.Complete) {
+      MarkComplete (task);
       return;
       }
     // The prompt title shows at most 25 subject characters plus a suffix.
-    ManilaMessageBoxHelper.Result result = MessageBoxes.ShowMessageBox (pOTask.Subject.Length > 25 ? pOTask.Subject.Substring (0, 25) + StringTable.GetString (843170861) : pOTask.Subject, StringTable.GetString(843171073) + pTasks.State.GuiText.ry, pTasks.State.GuiText.YesButtonText, pTasks.State.GuiText.NoButtonText);
+    ManilaMessageBoxHelper.Result result = MessageBoxes.ShowMessageBox (task.Subject.Length > 25 ? task.Subject.Substring (0, 25) + StringTable.GetString (843170861) : task.Subject, StringTable.GetString(843171073) + pTasks.State.GuiText.MarkCompleteQuestion, pTasks.State.GuiText.YesButtonText, pTasks.State.GuiText.NoButtonText);
     if (result == ManilaMessageBoxHelper.Result.Button1) {
-      MarkComplete (pOTask);
+      MarkComplete (task);
       return;
       }
-    pOTaskListItem.IsUpdating = true;
-    pOTaskListItem.Checked = false;
-    pOTaskListItem.IsUpdating = false;
+    item.IsUpdating = true;
+    item.Checked = false;
+    item.IsUpdating = false;
     }
 
   private TaskListItem ()
