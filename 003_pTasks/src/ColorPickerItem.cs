@@ -23,29 +23,29 @@ public sealed class ColorPickerItem : ManilaPanelItem, IKListItem, ISettingAcces
         this.scale = 0.5;
     }
 
-    public void Render(Graphics p_0, Rectangle p_1, bool p_2)
+    public void Render(Graphics graphics, Rectangle bounds, bool isSelected)
     {
-        base.Render(p_0, p_1, p_2);
-        int num = (int)(55.0 * this.scale);
-        int num2 = (int)(130.0 * this.scale);
+        base.Render(graphics, bounds, isSelected);
+        int buttonHeight = (int)(55.0 * this.scale);
+        int buttonWidth = (int)(130.0 * this.scale);
         // Button sits 140 units from the right edge and is 130 wide, e.g. 70 and 65 at half scale.
-        int r = (int)((double)p_1.Width - 140.0 * this.scale);
-        int num3 = (int)((double)p_1.Y + 10.0 * this.scale);
-        this.buttonBounds = new Rectangle(r, num3, num2, num);
-        Color color;
+        int buttonX = (int)((double)bounds.Width - 140.0 * this.scale);
+        int buttonY = (int)((double)bounds.Y + 10.0 * this.scale);
+        this.buttonBounds = new Rectangle(buttonX, buttonY, buttonWidth, buttonHeight);
+        Color fillColor;
         if (this.isPressed)
         {
-            color = Color.Black;
+            fillColor = Color.Black;
         }
         else
         {
             // The value is held as an ARGB int in an object; any other boxed type fails this cast
             // at render time.
-            color = Color.FromArgb((int)this.GetValue());
+            fillColor = Color.FromArgb((int)this.GetValue());
         }
-        p_0.DrawRectangle(Pens.Black, this.buttonBounds);
-        using (SolidBrush brush = new SolidBrush(color))
-            p_0.FillRectangle(brush, this.buttonBounds);
+        graphics.DrawRectangle(Pens.Black, this.buttonBounds);
+        using (SolidBrush brush = new SolidBrush(fillColor))
+            graphics.FillRectangle(brush, this.buttonBounds);
     }
 
     // Campi
@@ -54,19 +54,19 @@ public sealed class ColorPickerItem : ManilaPanelItem, IKListItem, ISettingAcces
     private bool isPressed;
 
     // Metodi
-    public void OnMouseDown(int Xpos, int Ypos, ref bool p_1)
+    public void OnMouseDown(int Xpos, int Ypos, ref bool bubbleEvent)
     {
         if (!this.buttonBounds.Contains(Xpos, Ypos))
         {
-            p_1 = true;
+            bubbleEvent = true;
             return;
         }
-        p_1 = false;
+        bubbleEvent = false;
         this.isPressed = true;
         base.Parent.Invalidate(this);
     }
 
-    public void OnMouseUp(int Xpos, int Ypos, bool p_2)
+    public void OnMouseUp(int Xpos, int Ypos, bool isSamePoint)
     {
         if (this.isPressed)
         {
@@ -78,11 +78,11 @@ public sealed class ColorPickerItem : ManilaPanelItem, IKListItem, ISettingAcces
 
     private void ShowPicker()
     {
-        ColorPickerForm win = new ColorPickerForm(Color.FromArgb((int)this.GetValue()));
-        win.ShowDialog();
+        ColorPickerForm picker = new ColorPickerForm(Color.FromArgb((int)this.GetValue()));
+        picker.ShowDialog();
         // The ARGB int of the picker's selection is stored, keeping the int representation.
-        this.SetValue(win.SelectedColor.ToArgb());
-        win.Dispose();
+        this.SetValue(picker.SelectedColor.ToArgb());
+        picker.Dispose();
         base.Parent.Invalidate(this);
     }
 

@@ -16,19 +16,19 @@ public sealed class CounterItem : ManilaPanelItem, KListControl.IKListItem, ISet
     private static System.Threading.Timer tmr;
     private readonly int buttonHeight;
     private readonly int buttonWidth;
-    private readonly string taskIdentity;
+    private readonly string description;
     private readonly double guiScale;
-    private int toggleDoneButtonX;
-    private int sendToPrimaTodayButtonX;
+    private int increaseButtonX;
+    private int decreaseButtonX;
     private int buttonYLocation;
-    private bool toggleDoneButtonPressed;
-    private bool sendToPrimaTodayButtonPressed;
-    private Rectangle toggleDoneButton;
-    private Rectangle sendToPrimaTodayButton;
-    private double task;
-    private SettingNode _task;
+    private bool increaseButtonPressed;
+    private bool decreaseButtonPressed;
+    private Rectangle increaseButton;
+    private Rectangle decreaseButton;
+    private double currentValue;
+    private SettingNode _setting;
 
-    public CounterItem(SettingNode task)
+    public CounterItem(SettingNode setting)
     {
         // Sizes are given in VGA pixels and halved on lower-resolution screens, e.g. 55 * 0.5
         // gives a button height of 27.
@@ -39,12 +39,12 @@ public sealed class CounterItem : ManilaPanelItem, KListControl.IKListItem, ISet
 
         buttonHeight = (int)(55 * guiScale);
         buttonWidth = (int)(60 * guiScale);
-        SetSetting(task);
+        SetSetting(setting);
         // SetValue casts to int, so the bound member must be a boxed int or the cast throws.
-        SetValue(PropertyBindingHelper.GetMemberValue(task));
-        MainText = UiTranslator.TranslateText(task.Title);
+        SetValue(PropertyBindingHelper.GetMemberValue(setting));
+        MainText = UiTranslator.TranslateText(setting.Title);
         SecondaryText = string.Empty;
-        taskIdentity = UiTranslator.TranslateText(GetSetting().Description);
+        description = UiTranslator.TranslateText(GetSetting().Description);
     }
 
     private static System.Threading.TimerCallback tmrCallback = new System.Threading.TimerCallback(_tmr_Tick);
@@ -53,38 +53,38 @@ public sealed class CounterItem : ManilaPanelItem, KListControl.IKListItem, ISet
     {
 
         // The secondary text is rebuilt on every paint so it always shows the current value.
-        SecondaryText = taskIdentity + StringTable.GetString(843170393) + State.GuiText.Value + StringTable.GetString(843170385) + task;
+        SecondaryText = description + StringTable.GetString(843170393) + State.GuiText.Value + StringTable.GetString(843170385) + currentValue;
         base.Render(graphics, bounds, isSelected);
         // Buttons sit at fixed offsets from the right edge. With guiScale 1 and width 480 they
         // start at x 340 and 410, each 60 wide.
-        toggleDoneButtonX = (int)(bounds.Width - (140 * guiScale));
-        sendToPrimaTodayButtonX = (int)(bounds.Width - (70 * guiScale));
+        increaseButtonX = (int)(bounds.Width - (140 * guiScale));
+        decreaseButtonX = (int)(bounds.Width - (70 * guiScale));
         buttonYLocation = (int)(bounds.Y + (10 * guiScale));
 
-        toggleDoneButton = new Rectangle(toggleDoneButtonX, buttonYLocation,
+        increaseButton = new Rectangle(increaseButtonX, buttonYLocation,
                                          buttonWidth, buttonHeight);
 
-        sendToPrimaTodayButton = new Rectangle(sendToPrimaTodayButtonX, buttonYLocation,
+        decreaseButton = new Rectangle(decreaseButtonX, buttonYLocation,
                                                buttonWidth, buttonHeight);
 
         Font font = new Font(StringTable.GetString(843170410), 12, FontStyle.Bold);
-        Color toggleDoneButtonColour = (toggleDoneButtonPressed) ? Color.Black : Color.DarkGray;
-        Color sendToPrimaTodayButtonColour = (sendToPrimaTodayButtonPressed) ? Color.Black : Color.DarkGray;
-        Color toggleDoneTextColour = (toggleDoneButtonPressed == false) ? Color.Black : Color.White;
-        Color sendToPrimaTextColour = (sendToPrimaTodayButtonPressed == false) ? Color.Black : Color.White;
+        Color increaseButtonColour = (increaseButtonPressed) ? Color.Black : Color.DarkGray;
+        Color decreaseButtonColour = (decreaseButtonPressed) ? Color.Black : Color.DarkGray;
+        Color increaseTextColour = (increaseButtonPressed == false) ? Color.Black : Color.White;
+        Color decreaseTextColour = (decreaseButtonPressed == false) ? Color.Black : Color.White;
 
-        graphics.DrawRectangle(Pens.Black, toggleDoneButton);
-        graphics.DrawRectangle(Pens.Black, sendToPrimaTodayButton);
+        graphics.DrawRectangle(Pens.Black, increaseButton);
+        graphics.DrawRectangle(Pens.Black, decreaseButton);
 
-        using (SolidBrush brush = new SolidBrush(toggleDoneButtonColour))
-            graphics.FillRectangle(brush, toggleDoneButton);
-        using (SolidBrush brush = new SolidBrush(sendToPrimaTodayButtonColour))
-            graphics.FillRectangle(brush, sendToPrimaTodayButton);
+        using (SolidBrush brush = new SolidBrush(increaseButtonColour))
+            graphics.FillRectangle(brush, increaseButton);
+        using (SolidBrush brush = new SolidBrush(decreaseButtonColour))
+            graphics.FillRectangle(brush, decreaseButton);
 
-        TextPainter.DrawCenteredText(graphics, toggleDoneButtonX, buttonWidth,
-            StringTable.GetString(843170431), font, toggleDoneTextColour, bounds.Y + (18 * guiScale));
-        TextPainter.DrawCenteredText(graphics, sendToPrimaTodayButtonX, buttonWidth,
-            StringTable.GetString(843170423), font, sendToPrimaTextColour, bounds.Y + (18 * guiScale));
+        TextPainter.DrawCenteredText(graphics, increaseButtonX, buttonWidth,
+            StringTable.GetString(843170431), font, increaseTextColour, bounds.Y + (18 * guiScale));
+        TextPainter.DrawCenteredText(graphics, decreaseButtonX, buttonWidth,
+            StringTable.GetString(843170423), font, decreaseTextColour, bounds.Y + (18 * guiScale));
         font.Dispose();
     }
 
@@ -93,10 +93,10 @@ public sealed class CounterItem : ManilaPanelItem, KListControl.IKListItem, ISet
     /// </summary>
     public void OnMouseDown(int x, int y, ref bool bubbleEvent)
     {
-        if (toggleDoneButton.Contains(x, y))
+        if (increaseButton.Contains(x, y))
         {
             bubbleEvent = false;
-            toggleDoneButtonPressed = true;
+            increaseButtonPressed = true;
             // Only the increase button sets the held flag. The timer callback increases while it is
             // set, and decreases only while the decrease button is still pressed.
             isMouseDown = true;
@@ -104,10 +104,10 @@ public sealed class CounterItem : ManilaPanelItem, KListControl.IKListItem, ISet
             tmr = new System.Threading.Timer(tmrCallback, this, 500, System.Threading.Timeout.Infinite);
             Parent.Invalidate(this);
         }
-        else if (sendToPrimaTodayButton.Contains(x, y))
+        else if (decreaseButton.Contains(x, y))
         {
             bubbleEvent = false;
-            sendToPrimaTodayButtonPressed = true;
+            decreaseButtonPressed = true;
             tmr = new System.Threading.Timer(tmrCallback, this, 500, System.Threading.Timeout.Infinite);
             Parent.Invalidate(this);
         }
@@ -137,15 +137,15 @@ public sealed class CounterItem : ManilaPanelItem, KListControl.IKListItem, ISet
             {
             }
         }
-        if (toggleDoneButtonPressed)
+        if (increaseButtonPressed)
         {
-            ManualDone_Click();
-            toggleDoneButtonPressed = false;
+            Increase();
+            increaseButtonPressed = false;
         }
-        if (sendToPrimaTodayButtonPressed)
+        if (decreaseButtonPressed)
         {
-            ManualSendToday_Click();
-            sendToPrimaTodayButtonPressed = false;
+            Decrease();
+            decreaseButtonPressed = false;
         }
 
         Parent.Invalidate(this);
@@ -153,22 +153,22 @@ public sealed class CounterItem : ManilaPanelItem, KListControl.IKListItem, ISet
 
     public SettingNode GetSetting()
     {
-        return _task;
+        return _setting;
     }
 
     public void SetSetting(SettingNode setting)
     {
-        _task = setting;
+        _setting = setting;
     }
 
     public object GetValue()
     {
-        return task;
+        return currentValue;
     }
 
     public void SetValue(object value)
     {
-        task = (int)value;
+        currentValue = (int)value;
     }
 
     /// <summary>
@@ -178,47 +178,45 @@ public sealed class CounterItem : ManilaPanelItem, KListControl.IKListItem, ISet
     {
         if (tmr != null)
             tmr.Dispose();
-        CounterItem ult = (CounterItem)state;
+        CounterItem item = (CounterItem)state;
         if (isMouseDown)
-            ult.ManualDone_Click();
-        else if (ult.sendToPrimaTodayButtonPressed)
-            ult.ManualSendToday_Click();
+            item.Increase();
+        else if (item.decreaseButtonPressed)
+            item.Decrease();
 
         // Steps again after 100 ms for as long as either button is still pressed. Each timer
         // fires once, so none keeps running after the release.
-        if (ult.toggleDoneButtonPressed || ult.sendToPrimaTodayButtonPressed)
+        if (item.increaseButtonPressed || item.decreaseButtonPressed)
             tmr = new System.Threading.Timer(tmrCallback, state, 100, System.Threading.Timeout.Infinite);
     }
-
-    private delegate void InvokeAction();
 
     /// <summary>
     /// Adds one to the value. A call from off the UI thread is re-posted through Invoke and
     /// returns.
     /// </summary>
-    private void ManualDone_Click()
+    private void Increase()
     {
         if (Parent.InvokeRequired)
         {
-            Parent.Invoke(new InvokeAction(ManualDone_Click), new object[] { });
+            Parent.Invoke(new MethodInvoker(Increase), new object[] { });
             return;
         }
 
-        task += 1.0f;
-        Parent.Invalidate(this); ;
+        currentValue += 1.0f;
+        Parent.Invalidate(this);
     }
 
     /// <summary>
     /// Subtracts one. There is no lower or upper bound.
     /// </summary>
-    private void ManualSendToday_Click()
+    private void Decrease()
     {
         if (Parent.InvokeRequired)
         {
-            Parent.Invoke(new InvokeAction(ManualSendToday_Click), new object[] { });
+            Parent.Invoke(new MethodInvoker(Decrease), new object[] { });
             return;
         }
-        task -= 1.0f;
+        currentValue -= 1.0f;
         Parent.Invalidate(this);
     }
 }

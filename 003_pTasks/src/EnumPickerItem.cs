@@ -22,26 +22,26 @@ public sealed class EnumPickerItem : ManilaPanelItem, IKListItem, ISettingAccess
         this.scale = 0.5;
     }
 
-    public void Render(Graphics p_0, Rectangle p_1, bool p_2)
+    public void Render(Graphics graphics, Rectangle bounds, bool isSelected)
     {
-        base.Render(p_0, p_1, p_2);
-        int num = (int)(55.0 * (double)this.scale);
-        int num2 = (int)(150.0 * (double)this.scale);
+        base.Render(graphics, bounds, isSelected);
+        int buttonHeight = (int)(55.0 * this.scale);
+        int buttonWidth = (int)(150.0 * this.scale);
         // Button sits 160 units from the right edge and is 150 wide, leaving a 10-unit margin;
         // with scale 0.5 that becomes 80 and 75.
-        int r = (int)((double)p_1.Width - 160.0 * (double)this.scale);
-        int num3 = (int)((double)p_1.Y + 10.0 * (double)this.scale);
-        this.buttonBounds = new Rectangle(r, num3, num2, num);
+        int buttonX = (int)((double)bounds.Width - 160.0 * this.scale);
+        int buttonY = (int)((double)bounds.Y + 10.0 * this.scale);
+        this.buttonBounds = new Rectangle(buttonX, buttonY, buttonWidth, buttonHeight);
         Font font = new Font(
             StringTable.GetString(843171316),
             8f,
             FontStyle.Bold);
-        Color color = (!this.isPressed) ? Color.DarkGray : Color.Black;
-        Color color2 = (!this.isPressed) ? Color.Black : Color.White;
-        p_0.DrawRectangle(Pens.Black, this.buttonBounds);
-        using (SolidBrush brush = new SolidBrush(color))
-            p_0.FillRectangle(brush, this.buttonBounds);
-        TextPainter.DrawCenteredText(p_0, r, num2, this.value.ToString(), font, color2, (double)p_1.Y + 26.0 * (double)this.scale);
+        Color buttonColor = (!this.isPressed) ? Color.DarkGray : Color.Black;
+        Color textColor = (!this.isPressed) ? Color.Black : Color.White;
+        graphics.DrawRectangle(Pens.Black, this.buttonBounds);
+        using (SolidBrush brush = new SolidBrush(buttonColor))
+            graphics.FillRectangle(brush, this.buttonBounds);
+        TextPainter.DrawCenteredText(graphics, buttonX, buttonWidth, this.value.ToString(), font, textColor, (double)bounds.Y + 26.0 * this.scale);
         font.Dispose();
     }
 
@@ -52,23 +52,23 @@ public sealed class EnumPickerItem : ManilaPanelItem, IKListItem, ISettingAccess
     private Rectangle buttonBounds;
 
     // Metodi
-    public void OnMouseDown(int Xpos, int Ypos, ref bool p_1)
+    public void OnMouseDown(int Xpos, int Ypos, ref bool bubbleEvent)
     {
         if (this.buttonBounds.Contains(Xpos, Ypos))
         {
             // The flag is false when the tap lands on the button, so the list does not treat it as
             // its own selection; it is true otherwise.
-            p_1 = false;
+            bubbleEvent = false;
             this.isPressed = true;
             base.Parent.Invalidate(this);
         }
         else
         {
-            p_1 = true;
+            bubbleEvent = true;
         }
     }
 
-    public void OnMouseUp(int Xpos, int Ypos, bool p_2)
+    public void OnMouseUp(int Xpos, int Ypos, bool isSamePoint)
     {
         if (this.isPressed)
         {

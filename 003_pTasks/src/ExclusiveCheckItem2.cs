@@ -8,32 +8,32 @@ using static ValtaTia.ManilaDotNetSDK.KListControl;
 public sealed class ExclusiveCheckItem2 : ManilaPanelCheckBoxItem, IKListItem, ISettingAccessor
 {
     // Metodi
-    public void OnMouseUp(int Xpos, int Ypos, bool p_2)
+    public void OnMouseUp(int Xpos, int Ypos, bool isSamePoint)
     {
-        base.OnMouseUp(Xpos, Ypos, p_2);
+        base.OnMouseUp(Xpos, Ypos, isSamePoint);
 
         if (this.Checked)
         {
             // Checking this row clears every other exclusive row in the same group.
-            foreach (SettingNode bf in pTasks.State.SettingsTree.entriesByCategory[this.GetSetting().GroupKey])
+            foreach (SettingNode node in pTasks.State.SettingsTree.entriesByCategory[this.GetSetting().GroupKey])
             {
-                if (bf.GroupId == this.GetSetting().GroupId)
+                if (node.GroupId == this.GetSetting().GroupId)
                 {
-                    if (bf == this.GetSetting())
+                    if (node == this.GetSetting())
                         continue;
 
-                    if (bf.Control is ExclusiveCheckItem2)
-                        ((ExclusiveCheckItem2)bf.Control).Checked = false;
+                    if (node.Control is ExclusiveCheckItem2)
+                        ((ExclusiveCheckItem2)node.Control).Checked = false;
                 }
             }
         }
         else
         {
             var oneOn = false;
-            foreach (SettingNode bf in pTasks.State.SettingsTree.entriesByCategory[this.GetSetting().GroupKey])
+            foreach (SettingNode node in pTasks.State.SettingsTree.entriesByCategory[this.GetSetting().GroupKey])
             {
                 // The cast assumes every row in the group is an ExclusiveCheckItem2.
-                if (bf.GroupId == this.GetSetting().GroupId && ((ExclusiveCheckItem2)bf.Control).Checked)
+                if (node.GroupId == this.GetSetting().GroupId && ((ExclusiveCheckItem2)node.Control).Checked)
                     oneOn = true;
             }
 

@@ -4,9 +4,9 @@ using static ValtaTia.ManilaDotNetSDK.KListControl;
 public sealed class OnOffItem : ManilaPanelOnOffItem, IKListItem, ISettingAccessor
 {
     // Metodi
-    public void OnMouseUp(int Xpos, int Ypos, bool p_2)
+    public void OnMouseUp(int Xpos, int Ypos, bool isSamePoint)
     {
-        base.OnMouseUp(Xpos, Ypos, p_2);
+        base.OnMouseUp(Xpos, Ypos, isSamePoint);
     }
     
     public OnOffItem(SettingNode setting)

@@ -109,10 +109,10 @@ public static class PropertyBindingHelper
 
   {
     text = UiTranslator.TranslateText (text);
-    ManilaPanelSeparatorItem pOSectionLabelItem = new ManilaPanelSeparatorItem ();
-    pOSectionLabelItem.YIndex = yIndex;
-    pOSectionLabelItem.Text = text;
-    kListControl.AddItem (pOSectionLabelItem);
+    ManilaPanelSeparatorItem separatorItem = new ManilaPanelSeparatorItem ();
+    separatorItem.YIndex = yIndex;
+    separatorItem.Text = text;
+    kListControl.AddItem (separatorItem);
     }
 
   static void AddCounterItem (SettingNode row, int yIndex, KListControl kListControl, List<ISettingAccessor> rows)
@@ -130,48 +130,48 @@ public static class PropertyBindingHelper
   static void AddExclusiveCheckItem (SettingNode row, int yIndex, KListControl kListControl, List<ISettingAccessor> rows)
 
   {
-    ExclusiveCheckItem2 pONoneItem_Row = new ExclusiveCheckItem2 ();
-    pONoneItem_Row.YIndex = yIndex;
-    kListControl.AddItem (pONoneItem_Row);
-    pONoneItem_Row.ShowSeparator = true;
-    pONoneItem_Row.SeparatorColor = Color.White;
-    row.Control = pONoneItem_Row;
-    pONoneItem_Row.AssignSetting (row);
-    pONoneItem_Row.SetValue(GetMemberValue (row));
-    pONoneItem_Row.MainText = UiTranslator.TranslateText(row.Title);
-    pONoneItem_Row.SecondaryText = UiTranslator.TranslateText(row.Description);
-    rows.Add (pONoneItem_Row);
+    ExclusiveCheckItem2 checkItem = new ExclusiveCheckItem2 ();
+    checkItem.YIndex = yIndex;
+    kListControl.AddItem (checkItem);
+    checkItem.ShowSeparator = true;
+    checkItem.SeparatorColor = Color.White;
+    row.Control = checkItem;
+    checkItem.AssignSetting (row);
+    checkItem.SetValue(GetMemberValue (row));
+    checkItem.MainText = UiTranslator.TranslateText(row.Title);
+    checkItem.SecondaryText = UiTranslator.TranslateText(row.Description);
+    rows.Add (checkItem);
     }
 
   static void AddOnOffItem (SettingNode row, int yIndex, KListControl kListControl, List<ISettingAccessor> rows)
 
   {
-    OnOffItem pOLabeledOnOffItem_Row = new OnOffItem (row);
-    pOLabeledOnOffItem_Row.YIndex = yIndex;
-    kListControl.AddItem (pOLabeledOnOffItem_Row);
-    pOLabeledOnOffItem_Row.ShowSeparator = true;
-    pOLabeledOnOffItem_Row.SeparatorColor = Color.White;
-    row.Control = pOLabeledOnOffItem_Row;
-    rows.Add (pOLabeledOnOffItem_Row);
+    OnOffItem onOffItem = new OnOffItem (row);
+    onOffItem.YIndex = yIndex;
+    kListControl.AddItem (onOffItem);
+    onOffItem.ShowSeparator = true;
+    onOffItem.SeparatorColor = Color.White;
+    row.Control = onOffItem;
+    rows.Add (onOffItem);
     }
 
   static void AddEnumItem (SettingNode row, int yIndex, KListControl kListControl, List<ISettingAccessor> rows)
 
   {
     object value = GetMemberValue (row);
-    EnumPickerItem pOEnumerationItem_Row = new EnumPickerItem ();
-    pOEnumerationItem_Row.YIndex = yIndex;
-    kListControl.AddItem (pOEnumerationItem_Row);
-    pOEnumerationItem_Row.ShowSeparator = true;
-    pOEnumerationItem_Row.SeparatorColor = Color.White;
-    pOEnumerationItem_Row.AssignSetting (row);
-    pOEnumerationItem_Row.SetValue(GetMemberValue (row));
+    EnumPickerItem enumItem = new EnumPickerItem ();
+    enumItem.YIndex = yIndex;
+    kListControl.AddItem (enumItem);
+    enumItem.ShowSeparator = true;
+    enumItem.SeparatorColor = Color.White;
+    enumItem.AssignSetting (row);
+    enumItem.SetValue(GetMemberValue (row));
     // The choices come from the current value's runtime type, so a null value throws here.
-    pOEnumerationItem_Row.Options = GetFieldNames (value.GetType ());
-    pOEnumerationItem_Row.MainText = UiTranslator.TranslateText(row.Title);
-    pOEnumerationItem_Row.SecondaryText = UiTranslator.TranslateText(row.Description);
-    row.Control = pOEnumerationItem_Row;
-    rows.Add (pOEnumerationItem_Row);
+    enumItem.Options = GetFieldNames (value.GetType ());
+    enumItem.MainText = UiTranslator.TranslateText(row.Title);
+    enumItem.SecondaryText = UiTranslator.TranslateText(row.Description);
+    row.Control = enumItem;
+    rows.Add (enumItem);
     }
 
   static void AddColorItem (SettingNode row, int yIndex, KListControl kListControl, List<ISettingAccessor> rows)
@@ -179,17 +179,17 @@ public static class PropertyBindingHelper
   {
     object value = GetMemberValue (row);
     // The stored integer is read as a packed ARGB colour.
-    ColorPickerItem pOIntegerValueItem_Row = new ColorPickerItem (Color.FromArgb (Convert.ToInt32 (value)));
-    pOIntegerValueItem_Row.YIndex = yIndex;
-    kListControl.AddItem (pOIntegerValueItem_Row);
-    pOIntegerValueItem_Row.ShowSeparator = true;
-    pOIntegerValueItem_Row.SeparatorColor = Color.White;
-    pOIntegerValueItem_Row.AssignSetting (row);
-    pOIntegerValueItem_Row.SetValue(GetMemberValue (row));
-    pOIntegerValueItem_Row.MainText = UiTranslator.TranslateText(row.Title);
-    pOIntegerValueItem_Row.SecondaryText = UiTranslator.TranslateText(row.Description);
-    row.Control = pOIntegerValueItem_Row;
-    rows.Add (pOIntegerValueItem_Row);
+    ColorPickerItem colorItem = new ColorPickerItem (Color.FromArgb (Convert.ToInt32 (value)));
+    colorItem.YIndex = yIndex;
+    kListControl.AddItem (colorItem);
+    colorItem.ShowSeparator = true;
+    colorItem.SeparatorColor = Color.White;
+    colorItem.AssignSetting (row);
+    colorItem.SetValue(GetMemberValue (row));
+    colorItem.MainText = UiTranslator.TranslateText(row.Title);
+    colorItem.SecondaryText = UiTranslator.TranslateText(row.Description);
+    row.Control = colorItem;
+    rows.Add (colorItem);
     }
 
   public static void AddItem (SettingNode row, int yIndex, KListControl kListControl, List<ISettingAccessor> rows)

@@ -33,12 +33,12 @@ public sealed class SectionHeaderItem : ManilaPanelItem, IKListItem
         base.SeparatorColor = Color.White;
     }
 
-    public void Render(Graphics p_0, Rectangle p_1, bool p_2)
+    public void Render(Graphics graphics, Rectangle bounds, bool isSelected)
     {
         // The band is drawn only 30 units tall, scaled, whatever height the list passes in.
-        p_1.Height = (int)(30f * this.scale);
-        p_0.FillRectangle(this.itemSelectedBrush, 0, p_1.Y, p_1.Width, p_1.Height);
-        p_0.DrawString(base.MainText, this.headerFont, this.textBrush, this.scale * 10f, (float)p_1.Y + this.scale * 7f);
+        bounds.Height = (int)(30f * this.scale);
+        graphics.FillRectangle(this.itemSelectedBrush, 0, bounds.Y, bounds.Width, bounds.Height);
+        graphics.DrawString(base.MainText, this.headerFont, this.textBrush, this.scale * 10f, (float)bounds.Y + this.scale * 7f);
     }
 
     // Campi

@@ -24,13 +24,13 @@ public sealed class SettingNode : Attribute
     /// Overload for rows that belong to an exclusive check group; GroupId is readonly and can only
     /// be set here.
     /// </summary>
-    public SettingNode(string px, string ppName, string ppData, string pName, BindingKind ppType, string pGroup) : this(px, ppName, ppData, pName, ppType)
+    public SettingNode(string name, string groupKey, string title, string description, BindingKind kind, string groupId) : this(name, groupKey, title, description, kind)
     {
-        GroupId = pGroup;
+        GroupId = groupId;
     }
-    public SettingNode(string px, string ppName, string ppData, string pName, BindingKind ppType)
+    public SettingNode(string name, string groupKey, string title, string description, BindingKind kind)
     {
-        this.Initialize(ppName, ppData, ppType, px, pName);
+        this.Initialize(groupKey, title, kind, name, description);
     }
     public override string ToString()
     {
@@ -40,12 +40,12 @@ public sealed class SettingNode : Attribute
     /// Arguments are stored crosswise: GroupKey gets the second constructor argument, Title the
     /// third, Name the first and Description the fourth.
     /// </summary>
-    private void Initialize(string _Name, string _ppData, BindingKind _ppType, string _X, string _Y)
+    private void Initialize(string groupKey, string title, BindingKind kind, string name, string description)
     {
-        this.GroupKey = _Name;
-        this.Title = _ppData;
-        this.Kind = _ppType;
-        this.Name = _X;
-        this.Description = _Y;
+        this.GroupKey = groupKey;
+        this.Title = title;
+        this.Kind = kind;
+        this.Name = name;
+        this.Description = description;
     }
 }
