@@ -196,7 +196,7 @@ public sealed class ErrorReportForm : Form
 
   {
     EmailMessage emailMessage = new EmailMessage ();
-    emailMessage.Subject = string.Concat (0.79902, StringTable.GetString(843169947), reportedException.Message);
+    emailMessage.Subject = string.Concat (pTasks.State.Version, StringTable.GetString(843169947), reportedException.Message);
     emailMessage.BodyText = reportText;
     emailMessage.To.Add (new Recipient (StringTable.GetString(843169939), StringTable.GetString(843169977)));
     // This only opens a compose form; the user decides whether to send.

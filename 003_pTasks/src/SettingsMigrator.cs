@@ -11,9 +11,9 @@ public static class SettingsMigrator
         // Update0598 saves, which stamps the current version, so the loaded version is kept here.
         double loadedVersion = State.Settings.SettingsVersion;
         // If the version already matches, nothing runs. This includes the per-load reset below.
-        if (0.79902 == State.Settings.SettingsVersion)
+        if (State.Version == State.Settings.SettingsVersion)
             return;
-        else if (0.79902 > State.Settings.SettingsVersion)
+        else if (State.Version > State.Settings.SettingsVersion)
             Update0598();
 
         // The steps below apply only to settings read from a file, not to fresh defaults.
@@ -28,7 +28,7 @@ public static class SettingsMigrator
         // The one-week notification pause is cleared each time this runs.
         State.Settings.DisableNotificationsForAweek = false;
 
-        if (loadedVersion < 0.714)
+        if (loadedVersion < State.VersionForceSettingsClear)
             Update0735();
     }
 

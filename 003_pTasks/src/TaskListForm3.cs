@@ -849,7 +849,7 @@ public sealed class TaskListForm3 : Form
 
     private void menuItem6_Click(object sender, EventArgs e)
     {
-        String text = String.Concat(StringTable.GetString(843171548), 0.79902, StringTable.GetString(843171539));
+        String text = String.Concat(StringTable.GetString(843171548), State.Version, StringTable.GetString(843171539));
 
         if (State.Settings.InterfaceLanguage != Settings.SettingLanguage.English && State.Settings.InterfaceLanguage != Settings.SettingLanguage.Custom)
         {

@@ -71,7 +71,7 @@ public static class UpdateChecker
         string downloadUrl = StringSplitHelper.GetWord(line, 4, StringTable.GetString(843170478));
 		bool canDownload = StringSplitHelper.GetWord(line, 3, StringTable.GetString(843170478)) == StringTable.GetString(843174746);
 
-        if (version > 0.79902)
+        if (version > pTasks.State.Version)
         {
             const int minDaysBetweenNotices = 1;
 
@@ -87,8 +87,7 @@ public static class UpdateChecker
                         {
 							ProcessStartInfo info = new ProcessStartInfo();
 							info.FileName = pTasks.State.PathDirectory + StringTable.GetString(843174838);
-							ProcessStartInfo startInfo = info;
-							Process.Start(startInfo);
+							Process.Start(info);
 
 							pTasks.State.frmMain.ExitApplication();
                         }
@@ -121,7 +120,7 @@ public static class UpdateChecker
 		string prefix = StringTable.GetString(843174597) + StringSplitHelper.GetWord(line, 2, StringTable.GetString(843170478)) + StringTable.GetString(843170478);
 		string message = line.Replace(prefix, string.Empty);
 
-		if (version == 0.79902) { MessageBoxes.ShowMessageBox(StringTable.GetString(843174738), message, StringTable.GetString(843172059)); }
+		if (version == pTasks.State.Version) { MessageBoxes.ShowMessageBox(StringTable.GetString(843174738), message, StringTable.GetString(843172059)); }
 	}
 
 	public static bool DownloadFile(string url, string path)
@@ -144,10 +143,8 @@ public static class UpdateChecker
             int bufferSize = 10240;
             byte[] buffer = new byte[bufferSize];
             int read;
-            int total = 0;
             while ((read = stream.Read(buffer, 0, bufferSize)) > 0)
             {
-                total += read;
                 file.Write(buffer, 0, read);
             }
             success = true;
@@ -173,8 +170,8 @@ public static class UpdateChecker
             stream = response.GetResponseStream();
             int bufferSize = 10240;
             byte[] buffer = new byte[bufferSize];
-            int read; int total = 0;
-            while ((read = stream.Read(buffer, 0, bufferSize)) > 0) { total = total + read; }
+            int read;
+            while ((read = stream.Read(buffer, 0, bufferSize)) > 0) { }
             success = true;
         }
         catch (Exception) { success = false; }
