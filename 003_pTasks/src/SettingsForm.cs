@@ -16,7 +16,7 @@ public sealed class SettingsForm : Form
     private MenuItem cancelMenuItem;
     private KListControl kListControl1;
     private ManilaHeader headerPanel;
-    private int y;
+    private int rowIndex;
 
     public List<ISettingAccessor> listItems = new List<ISettingAccessor>();
 
@@ -25,7 +25,7 @@ public sealed class SettingsForm : Form
         InitializeComponent();
         headerPanel.Text = StringTable.GetString(843170901);
         UiTranslator.TranslateForm(this);
-        // The settings tree is filled before Load reads it in Init_Task_Select.
+        // The settings tree is filled before Load reads it in OnFormLoad.
         Settings.PopulateTree();
     }
 
@@ -80,51 +80,50 @@ public sealed class SettingsForm : Form
         Location = new Point(0, 52);
         Menu = mainMenu1;
         Name = StringTable.GetString(843170890);
-        Load += new EventHandler(Init_Task_Select);
+        Load += new EventHandler(OnFormLoad);
         ResumeLayout(false);
     }
 
     /// <summary>
-    /// Rebuilds the list from scratch. y is the running row index, starting at 0.
+    /// Rebuilds the list from scratch. rowIndex is the running row index, starting at 0.
     /// </summary>
-    private void Init_Task_Select(object sender, EventArgs e)
+    private void OnFormLoad(object sender, EventArgs e)
     {
         kListControl1.Clear();
         kListControl1.BackColor = Color.LightGray;
-        y = 0;
+        rowIndex = 0;
         foreach (string category in State.SettingsTree.entriesByCategory.Keys)
         {
-            bool exitFunc = false;
-            foreach (SettingNode t in State.SettingsTree.entriesByCategory[category])
+            bool hasMatch = false;
+            foreach (SettingNode node in State.SettingsTree.entriesByCategory[category])
             {
                 // A category gets a separator only if it has at least one node whose name matches
                 // the filter string used below.
-                if (t.Name == StringTable.GetString(843170901))
+                if (node.Name == StringTable.GetString(843170901))
                 {
-                    exitFunc = true;
+                    hasMatch = true;
                     break;
                 }
             }
 
-            if (exitFunc) { PropertyBindingHelper.AddSeparator(category, y++, kListControl1); }
+            if (hasMatch) { PropertyBindingHelper.AddSeparator(category, rowIndex++, kListControl1); }
 
-            foreach (SettingNode task in State.SettingsTree.entriesByCategory[category])
+            foreach (SettingNode node in State.SettingsTree.entriesByCategory[category])
             {
-                if (task.Name == StringTable.GetString(843170901))
+                if (node.Name == StringTable.GetString(843170901))
                 {
-                    SettingNode t = task;
                     // Every added accessor is also collected in listItems so Done can persist it.
-                    PropertyBindingHelper.AddItem(t, y++, kListControl1, listItems);
+                    PropertyBindingHelper.AddItem(node, rowIndex++, kListControl1, listItems);
                 }
             }
         }
         // An empty trailing row ends the list.
-        ListItemFactory.AddHeaderItem(string.Empty, kListControl1, y);
+        ListItemFactory.AddHeaderItem(string.Empty, kListControl1, rowIndex);
     }
 
     private void cancelToolStripMenuItem_Click(object sender, EventArgs e)
     {
-        ExitFunc();
+        CloseForm();
     }
 
     /// <summary>
@@ -133,13 +132,13 @@ public sealed class SettingsForm : Form
     private void donemenuitem_Click(object sender, EventArgs e)
     {
         PropertyBindingHelper.PersistItems(listItems);
-        ExitFunc();
+        CloseForm();
     }
 
     /// <summary>
     /// Shared by Done and Cancel. It releases the list and its items before the form closes.
     /// </summary>
-    private void ExitFunc()
+    private void CloseForm()
     {
         kListControl1.Dispose();
         listItems.Clear();

@@ -98,11 +98,7 @@ using System.Windows.Forms;
         private void AddTask(Task task)
         {
             this.taskCount++;
-            Task current = task;
-            KListControl list = this.listControl;
-            int index;
-
-            TaskListItem item = ListItemFactory.AddTaskItem(current, list, index = this.itemIndex++, true);
+            TaskListItem item = ListItemFactory.AddTaskItem(task, this.listControl, this.itemIndex++, true);
             item.CanToggleComplete = true;
         }
 
@@ -165,9 +161,8 @@ using System.Windows.Forms;
 			else if (pTasks.State.Settings.CategoriesImportance) { category = UiTranslator.Translate(category); }
 
             SectionHeaderItem item = new SectionHeaderItem();
-			int index;
 
-            item.YIndex = index = this.itemIndex++;
+            item.YIndex = this.itemIndex++;
             item.MainText = category;
 
             item.InitializeStyle();

@@ -25,7 +25,7 @@ public sealed class TaskListForm2 : Form
     private int nodesVisibleMain = 0;
     private int nodesVisibleActions = 0;
     private readonly List<ISettingAccessor> LinksCollection = new List<ISettingAccessor>();
-    private Settings tmpSettings;
+    private Settings originalSettings;
 
     /// <summary>
     /// Initialises a new instance of the Settings Form.
@@ -130,7 +130,7 @@ public sealed class TaskListForm2 : Form
         this.mnuOptionsCancel.Text = "Cancel";
         this.mnuOptionsCancel.Click += delegate(Object sender, EventArgs e)
         {
-            State.Settings = tmpSettings;
+            State.Settings = originalSettings;
             CancelAndClose();
         };
         //
@@ -140,7 +140,7 @@ public sealed class TaskListForm2 : Form
         this.mnuActions.Click += delegate(Object sender, EventArgs e)
         {
             PropertyBindingHelper.PersistItems(LinksCollection);
-            CreateGui1();
+            FillActionsList();
         };
         // 
         // keyControlActions
@@ -174,11 +174,11 @@ public sealed class TaskListForm2 : Form
         this.Location = new Point(0, 52);
         this.Menu = this.mnuMain;
         this.Name = StringTable.GetString(843170339);
-        this.Load += new EventHandler(this.OnControl);
+        this.Load += new EventHandler(this.OnFormLoad);
         this.ResumeLayout(false);
     }
 
-    private void CreateGui1()
+    private void FillActionsList()
     {
         // Clearing first lets Actions rebuild the list repeatedly without duplicating task rows.
         this.keyControlActions.Clear();
@@ -204,16 +204,16 @@ public sealed class TaskListForm2 : Form
     }
 
     /// <summary>
-    /// Initial Begin From ResolutionItem (Settings) Loading GUI.
+    /// Fills the settings list and the actions list when the form loads.
     /// </summary>
     /// <remarks>
     /// Clone Settings, populate GUI and Link GUI and Settings (adding Settings and GUI in an object list).
     /// </remarks>
-    private void OnControl(object sender, EventArgs e)
+    private void OnFormLoad(object sender, EventArgs e)
     {
         // The clone is taken before any list item is bound, so Cancel can put back the settings
         // exactly as they were when the form loaded.
-        tmpSettings = State.Settings.DeepClone();
+        originalSettings = State.Settings.DeepClone();
         this.keyControl.Clear();
 
         this.keyControl.BackColor = Color.LightGray;
@@ -225,30 +225,29 @@ public sealed class TaskListForm2 : Form
         {
             // A separator is only added for a category that holds at least one matching item, so
             // no empty headings appear.
-            bool scan = false;
-            foreach (SettingNode tmp in State.SettingsTree.entriesByCategory[category])
+            bool hasMatch = false;
+            foreach (SettingNode node in State.SettingsTree.entriesByCategory[category])
             {
-                if (tmp.Name == StringTable.GetString(843170376))
+                if (node.Name == StringTable.GetString(843170376))
                 {
-                    scan = true;
+                    hasMatch = true;
                     break;
                 }
             }
-            if (scan)
+            if (hasMatch)
             {
                 // The category name is copied into a new string before being handed to the
                 // separator.
                 String tmpCategory = new String(category.ToCharArray());
                 PropertyBindingHelper.AddSeparator(tmpCategory, nodesVisibleMain++, this.keyControl);
 
-                foreach (SettingNode tmpItem in State.SettingsTree.entriesByCategory[category])
+                foreach (SettingNode node in State.SettingsTree.entriesByCategory[category])
                 {
-                    if (tmpItem.Name == StringTable.GetString(843170376))
+                    if (node.Name == StringTable.GetString(843170376))
                     {
-                        SettingNode Item = tmpItem;
                         // Each bound item is also recorded in LinksCollection, which OK and
                         // Actions later persist from.
-                        PropertyBindingHelper.AddItem(Item, nodesVisibleMain++, this.keyControl, this.LinksCollection);
+                        PropertyBindingHelper.AddItem(node, nodesVisibleMain++, this.keyControl, this.LinksCollection);
                     }
                 }
             }
@@ -257,6 +256,6 @@ public sealed class TaskListForm2 : Form
         // create empty node
         ListItemFactory.AddHeaderItem(String.Empty, this.keyControl, nodesVisibleMain);
         // The actions list is rebuilt after the settings list so both are filled on load.
-        CreateGui1();
+        FillActionsList();
     }
 }

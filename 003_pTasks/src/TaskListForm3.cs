@@ -447,7 +447,7 @@ public sealed class TaskListForm3 : Form
         // With no grouping the whole session task collection is listed as one flat run, without
         // section headers.
         if (State.Settings.CategoriesNone)
-            this.TaskTraverse(State.Session.Tasks.Items);
+            this.AddTasks(State.Session.Tasks.Items);
         else
         {
             // stores category names
@@ -480,7 +480,7 @@ public sealed class TaskListForm3 : Form
             foreach (string name in cats)
             {
                 this.AddCategory(name);
-                this.TaskTraverse(catTasks[name]);
+                this.AddTasks(catTasks[name]);
             }
         }
 
@@ -495,24 +495,22 @@ public sealed class TaskListForm3 : Form
     /// <summary>
     /// Pass an item collection and it copies it if required and hides the tasks flagged as hidden.
     /// </summary>
-    /// <param name="srcData">Tasks to add to display list</param>
-    private void TaskTraverse(Object srcData)
+    /// <param name="tasks">Tasks to add to display list</param>
+    private void AddTasks(Object tasks)
     {
-        List<Task> sourceData = new List<Task>();
+        List<Task> visible = new List<Task>();
 
         // The argument is typed Object so both a PocketOutlook item collection and a List of tasks
         // can be passed; anything that does not enumerate Task objects fails at the cast.
-        foreach (Task t1 in (IEnumerable)srcData)
+        foreach (Task task in (IEnumerable)tasks)
         {
-            if (!TaskQueries.IsHidden(t1, true))
-                sourceData.Add(t1);
+            if (!TaskQueries.IsHidden(task, true))
+                visible.Add(task);
         }
 
         // Hidden tasks are removed before sorting so only visible tasks are ordered and numbered.
-        IEnumerable<Task> taskCollection = TaskQueries.SortTasks(sourceData);
-
-        foreach (Task t in taskCollection)
-            TaskDisplay(t);
+        foreach (Task task in TaskQueries.SortTasks(visible))
+            AddTask(task);
     }
 
     private void AddCategory(string category)
@@ -524,23 +522,23 @@ public sealed class TaskListForm3 : Form
         else if (State.Settings.CategoriesImportance)
             category = UiTranslator.Translate(category);
 
-        SectionHeaderItem mc = new SectionHeaderItem();
+        SectionHeaderItem header = new SectionHeaderItem();
 
         // Headers and tasks share one YIndex sequence; for example a header, two tasks and a
         // second header take indices 0, 1, 2 and 3.
-        mc.YIndex = TotalCount++;
+        header.YIndex = TotalCount++;
 
-        mc.MainText = category;
-        mc.InitializeStyle();
-        this.TaskList.AddItem(mc);
+        header.MainText = category;
+        header.InitializeStyle();
+        this.TaskList.AddItem(header);
     }
 
-    private void TaskDisplay(Task tp)
+    private void AddTask(Task task)
     {
         ++RealCount;
 
         // Every displayed task is counted in both counters, so RealCount never exceeds TotalCount.
-        ListItemFactory.AddTaskItem(tp, this.TaskList, TotalCount++, false).CanToggleComplete = true;
+        ListItemFactory.AddTaskItem(task, this.TaskList, TotalCount++, false).CanToggleComplete = true;
     }
 
     #endregion // end main methods
@@ -552,7 +550,7 @@ public sealed class TaskListForm3 : Form
         // thread before anything is disposed.
         if (this.TaskEntryBox.TextBox1.InvokeRequired)
         {
-            this.TaskEntryBox.TextBox1.Invoke(new ExitDelegate(ExitApplication));
+            this.TaskEntryBox.TextBox1.Invoke(new MethodInvoker(ExitApplication));
             return;
         }
 
@@ -876,5 +874,4 @@ public sealed class TaskListForm3 : Form
 
     #endregion
 
-    private delegate void ExitDelegate();
 }
