@@ -57,17 +57,15 @@ public sealed class AttributeIndex
 	public void LoadAttributes(Object obj)
 	{
         Type type = obj.GetType();
-        List<MemberInfo> membertInfoCollection = new List<MemberInfo>();
         // Only public members are returned by GetMembers, so non-public fields never become
         // settings items.
-        membertInfoCollection.AddRange(type.GetMembers());
-		foreach (MemberInfo memberInfo in membertInfoCollection)
+		foreach (MemberInfo memberInfo in type.GetMembers())
 		{
 			// get custom attribute for each MemberInfo
-			object[] arrayObject = memberInfo.GetCustomAttributes(typeof(SettingNode), false);
+			object[] attributes = memberInfo.GetCustomAttributes(typeof(SettingNode), false);
 
 			// add values
-			foreach (SettingNode option in arrayObject)
+			foreach (SettingNode option in attributes)
 			{
 				// Every attribute found on this object is pointed at the object itself, so later
 				// reads and writes go through it.

@@ -41,9 +41,8 @@ using System.Windows.Forms;
         private void AddListItem(string value)
         {
             ExclusiveCheckBoxItem item = new ExclusiveCheckBoxItem();
-			int index;
 
-            item.YIndex = index = this.itemIndex++;
+            item.YIndex = this.itemIndex++;
             listControl.AddItem(item);
 
             item.ShowSeparator = true;

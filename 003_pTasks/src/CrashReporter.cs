@@ -18,8 +18,8 @@ public static class CrashReporter
 
         // The dialog runs on its own thread so the caller's thread can stay where the exception
         // left it.
-        System.Threading.Thread Thread = new System.Threading.Thread(new ThreadStart(ShowCrashDialog));
-        Thread.Start();
+        System.Threading.Thread thread = new System.Threading.Thread(new ThreadStart(ShowCrashDialog));
+        thread.Start();
     }
 
     public static void ShowCrashDialog()

@@ -16,7 +16,7 @@ using System.Collections.Generic;
 
 			foreach (ExclusiveCheckItem item in this.GroupItems)
 			{
-				if ((object)item != (object)this && base.Checked) { item.Checked = false; }
+				if (item != this && base.Checked) { item.Checked = false; }
 			}
 
 			if (this.LinkedTextBox != null) { this.LinkedTextBox.Text = string.Empty; }

@@ -17,6 +17,6 @@ public interface ISettingAccessor
     /// <summary>
     /// Writes the value back into the bound settings object.
     /// </summary>
-    void SetValue(Object p0);
+    void SetValue(Object value);
     #endregion
 }

@@ -12,9 +12,8 @@ public sealed class OnOffItem : ManilaPanelOnOffItem, IKListItem, ISettingAccess
     public OnOffItem(SettingNode setting)
     {
         this.AssignSetting(setting);
-        // The initial on/off state comes from the bound setting and is cast straight to the
-        // panel's Status enum.
-        base.CurrentStatus = (ManilaPanelOnOffItem.Status)PropertyBindingHelper.GetOnOffStatus(setting);
+        // The initial on/off state comes from the bound setting.
+        base.CurrentStatus = PropertyBindingHelper.GetOnOffStatus(setting);
         base.MainText = UiTranslator.TranslateText(setting.Title);
         base.SecondaryText = UiTranslator.TranslateText(setting.Description);
     }

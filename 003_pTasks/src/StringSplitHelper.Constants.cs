@@ -4,5 +4,4 @@ public static partial class StringSplitHelper
     /// What GetWord returns for a word number past the last word, and for a string with no words.
     /// </summary>
     public const string NoWord = "";
-    public const string EmptyString = "";
 }

@@ -32,7 +32,7 @@ public static partial class StringSplitHelper
         }
         if (n == 0)
         {
-            return EmptyString;
+            return NoWord;
         }
         string[] WordArray = s.Split(terminator.ToCharArray());
         int z = 0;

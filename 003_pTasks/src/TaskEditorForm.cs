@@ -33,10 +33,10 @@ public sealed class TaskEditorForm : Form
         //All the date dialogs were not initialized with a date that is out of range of Poutlook
         dpStartDate.Value = dpDueDate.Value = dpAlarmTime.Value = dpAlarmDate.Value = State.EmptyDate;
 
-        // CanEditTask is true only in this constructor, which makes Save create and add a new
+        // IsNewTask is true only in this constructor, which makes Save create and add a new
         // Task. The edit constructor leaves it false, so Save updates ThisTask instead. The guard
         // flags are raised last so that user changes from now on reach the handlers.
-        CanEditTask = IsCheckBoxPopulating = IsDateComboPopulated = true;
+        IsNewTask = IsCheckBoxPopulating = IsDateComboPopulated = true;
         //A new task starts without categories
         SetCategories(string.Empty);
     }
@@ -620,7 +620,7 @@ public sealed class TaskEditorForm : Form
         // True for a new task: a fresh Task is filled and added to State.Tasks. An edited task is
         // written only when a field differs and the user answers Yes. Otherwise the form closes
         // without saving.
-        if (CanEditTask)
+        if (IsNewTask)
         {
             ThisTask = new Task();
             TaskSave(ThisTask);
@@ -1222,7 +1222,7 @@ public sealed class TaskEditorForm : Form
     /// <summary>
     /// True when a new task is being created
     /// </summary>
-    private readonly bool CanEditTask;
+    private readonly bool IsNewTask;
 
     /// <summary>
     /// Guards the check boxes against changes made by their own handlers

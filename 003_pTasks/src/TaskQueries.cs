@@ -101,12 +101,12 @@ internal static class TaskQueries
     /// Keys are category strings in first-seen order, and only categories with at least one visible
     /// task appear.
     /// </summary>
-    public static Dictionary<string, List<Task>> GroupByCategory(bool co)
+    public static Dictionary<string, List<Task>> GroupByCategory(bool completeOnly)
     {
         Dictionary<string, List<Task>> dl = new Dictionary<string, List<Task>>();
         foreach (Task t in State.Tasks)
         {
-            if (IsHidden(t, co))
+            if (IsHidden(t, completeOnly))
             {
                 continue;
             }
@@ -162,9 +162,9 @@ internal static class TaskQueries
             }
             else if (State.Settings.SortByImportanceDesc)
             {
-                // Importance maps through ToInt32 so ordering follows Low=1, Normal=2, High=3
+                // Importance maps through ImportanceRank so ordering follows Low=1, Normal=2, High=3
                 // rather than the enum's own values.
-                return tl.OrderBy(e => ToInt32(e.Importance));
+                return tl.OrderBy(e => ImportanceRank(e.Importance));
             }
         }
         else if (State.Settings.SortDescending)
@@ -187,13 +187,13 @@ internal static class TaskQueries
             }
             else if (State.Settings.SortByImportanceDesc)
             {
-                return tl.OrderByDescending(e => ToInt32(e.Importance));
+                return tl.OrderByDescending(e => ImportanceRank(e.Importance));
             }
         }
         return null;
     }
 
-    private static int ToInt32(Importance e)
+    private static int ImportanceRank(Importance e)
     {
         switch (e)
         {
