@@ -29,8 +29,8 @@ public sealed partial class CategoryPickerForm3 : Form
     private Label Label3;
     private Label Label4;
     public ManilaNewTextBox searchBox;
-    private InputPanel Panel2;
-    private TextBox Label5;
+    private InputPanel inputPanel;
+    private TextBox focusSinkBox;
 
     public CategoryPickerForm3(string preSelectedCategory)
     {
@@ -68,7 +68,7 @@ public sealed partial class CategoryPickerForm3 : Form
 
     void TextBox1_GotFocus(object sender, EventArgs e)
     {
-        Panel2.Enabled = true;
+        inputPanel.Enabled = true;
     }
 
     void searchBox_TextChanged(object sender, EventArgs e)
@@ -113,10 +113,10 @@ public sealed partial class CategoryPickerForm3 : Form
 
     private void CategoryCleaner()
     {
-        // Focus moves to the hidden Label5 and the input panel is closed before controls are
+        // Focus moves to the hidden focusSinkBox and the input panel is closed before controls are
         // disposed, so the keyboard is not left up over a closing form.
-        Label5.Focus();
-        Panel2.Enabled = false;
+        focusSinkBox.Focus();
+        inputPanel.Enabled = false;
         Application.DoEvents();
 
         // Handlers are removed before disposal so no event reaches the torn-down controls.
@@ -135,17 +135,17 @@ public sealed partial class CategoryPickerForm3 : Form
         Close();
     }
 
-    private void Panel2_EnabledChanged(object sender, EventArgs e)
+    private void inputPanel_EnabledChanged(object sender, EventArgs e)
     {
-        if (Panel2.Enabled == false)
+        if (inputPanel.Enabled == false)
         {
-            Label5.Focus();
+            focusSinkBox.Focus();
         }
     }
 
-    private void Label5_GotFocus(object sender, EventArgs e)
+    private void focusSinkBox_GotFocus(object sender, EventArgs e)
     {
-        Panel2.Enabled = false;
+        inputPanel.Enabled = false;
     }
 
     private void menuItem1_Click(object sender, EventArgs e)
@@ -200,8 +200,8 @@ public sealed partial class CategoryPickerForm3 : Form
         searchBox = new ManilaNewTextBox();
         Label3 = new Label();
         Label4 = new Label();
-        Label5 = new TextBox();
-        Panel2 = new InputPanel(components);
+        focusSinkBox = new TextBox();
+        inputPanel = new InputPanel(components);
         Panel1.SuspendLayout();
         SuspendLayout();
 
@@ -258,22 +258,22 @@ public sealed partial class CategoryPickerForm3 : Form
         Label4.Size = new Size(480, 30);
         Label4.Text = TopLabelText;
 
-        Label5.Location = new Point(252, 305);
-        Label5.Name = "Label5";
-        Label5.Size = new Size(200, 41);
-        Label5.TabIndex = 6;
-        Label5.Tag = UiTranslator.DoNotTranslate;
-        Label5.Visible = false;
-        Label5.GotFocus += new EventHandler(Label5_GotFocus);
+        focusSinkBox.Location = new Point(252, 305);
+        focusSinkBox.Name = "Label5";
+        focusSinkBox.Size = new Size(200, 41);
+        focusSinkBox.TabIndex = 6;
+        focusSinkBox.Tag = UiTranslator.DoNotTranslate;
+        focusSinkBox.Visible = false;
+        focusSinkBox.GotFocus += new EventHandler(focusSinkBox_GotFocus);
 
-        Panel2.EnabledChanged += new EventHandler(Panel2_EnabledChanged);
+        inputPanel.EnabledChanged += new EventHandler(inputPanel_EnabledChanged);
 
         AutoScaleDimensions = new SizeF(192f, 192f);
         AutoScaleMode = AutoScaleMode.Dpi;
         AutoScroll = true;
         ClientSize = new Size(480, 536);
         ControlBox = false;
-        Controls.Add(Label5);
+        Controls.Add(focusSinkBox);
         Controls.Add(Mainlist);
         Controls.Add(Panel1);
         Controls.Add(MainHeader);

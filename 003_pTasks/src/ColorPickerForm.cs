@@ -12,7 +12,7 @@ public sealed class ColorPickerForm : Form
 
     private System.ComponentModel.IContainer components;
     private Panel borderPanel;
-    private Label panel1;
+    private Label colourPreview;
     private ManilaHeader manilaHeader1;
     private ManilaTrackBar barr;
     private ManilaTrackBar barg;
@@ -42,7 +42,7 @@ public sealed class ColorPickerForm : Form
         labelr.Text = barr.Value.ToString();
         labelg.Text = barg.Value.ToString();
         labelb.Text = barb.Value.ToString();
-        panel1.BackColor = SelectedColor;
+        colourPreview.BackColor = SelectedColor;
     }
 
     /// <summary>
@@ -58,8 +58,8 @@ public sealed class ColorPickerForm : Form
         if (bar.Value > 255)
             bar.Value = 255;
         labelb.Text = bar.Value.ToString();
-        panel1.BackColor = Color.FromArgb(panel1.BackColor.R,
-                                          panel1.BackColor.G,
+        colourPreview.BackColor = Color.FromArgb(colourPreview.BackColor.R,
+                                          colourPreview.BackColor.G,
                                           bar.Value);
     }
 
@@ -73,9 +73,9 @@ public sealed class ColorPickerForm : Form
         if (bar.Value > 255)
             bar.Value = 255;
         labelg.Text = bar.Value.ToString();
-        panel1.BackColor = Color.FromArgb(panel1.BackColor.R,
+        colourPreview.BackColor = Color.FromArgb(colourPreview.BackColor.R,
                                           bar.Value,
-                                          panel1.BackColor.B);
+                                          colourPreview.BackColor.B);
     }
 
     private void barr_ValueChanged(object sender, int value)
@@ -87,9 +87,9 @@ public sealed class ColorPickerForm : Form
         if (bar.Value > 255)
             bar.Value = 255;
         labelr.Text = bar.Value.ToString();
-        panel1.BackColor = Color.FromArgb(bar.Value,
-                                          panel1.BackColor.G,
-                                          panel1.BackColor.B);
+        colourPreview.BackColor = Color.FromArgb(bar.Value,
+                                          colourPreview.BackColor.G,
+                                          colourPreview.BackColor.B);
     }
 
     /// <summary>
@@ -98,7 +98,7 @@ public sealed class ColorPickerForm : Form
     /// </summary>
     private void saveButton_Click(object sender, EventArgs e)
     {
-        SelectedColor = panel1.BackColor;
+        SelectedColor = colourPreview.BackColor;
         Close();
     }
 
@@ -117,7 +117,7 @@ public sealed class ColorPickerForm : Form
     private void InitializeComponent()
     {
         borderPanel = new Panel();
-        panel1 = new Label();
+        colourPreview = new Label();
         mainMenu1 = new MainMenu();
         saveMenuItem = new MenuItem();
         cancelMenuItem = new MenuItem();
@@ -136,16 +136,16 @@ public sealed class ColorPickerForm : Form
 
         borderPanel.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
         borderPanel.BackColor = Color.DimGray;
-        borderPanel.Controls.Add(panel1);
+        borderPanel.Controls.Add(colourPreview);
         borderPanel.Location = new Point(11, 230);
         borderPanel.Name = StringTable.GetString(843170973);
         borderPanel.Size = new Size(458, 341);
 
-        panel1.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
-        panel1.BackColor = Color.WhiteSmoke;
-        panel1.Location = new Point(3, 3);
-        panel1.Name = StringTable.GetString(843170963);
-        panel1.Size = new Size(452, 335);
+        colourPreview.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
+        colourPreview.BackColor = Color.WhiteSmoke;
+        colourPreview.Location = new Point(3, 3);
+        colourPreview.Name = StringTable.GetString(843170963);
+        colourPreview.Size = new Size(452, 335);
 
         mainMenu1.MenuItems.Add(saveMenuItem);
         mainMenu1.MenuItems.Add(cancelMenuItem);
