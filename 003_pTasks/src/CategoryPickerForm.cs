@@ -79,7 +79,7 @@ public sealed class CategoryPickerForm : Form
         doneMenuItem.Click += new EventHandler(donemenuitem_Click);
 
         cancelMenuItem.Text = StringTable.GetString(843170561);
-        cancelMenuItem.Click += delegate { ExitFunc(); };
+        cancelMenuItem.Click += delegate { CloseForm(); };
 
         openFileDialog1.FileName = StringTable.GetString(843170582);
 
@@ -139,13 +139,13 @@ public sealed class CategoryPickerForm : Form
                 else
                     selectedCategories.Add(item.MainText);
 
-        ExitFunc();
+        CloseForm();
     }
 
     /// <summary>
     /// Releases the list and its rows before closing, for both Done and Cancel.
     /// </summary>
-    private void ExitFunc()
+    private void CloseForm()
     {
         kListControl1.Dispose();
         checkBoxItems.Clear();

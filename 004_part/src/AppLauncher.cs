@@ -7,8 +7,7 @@ internal static class AppLauncher
 	[MTAThread]
 	private static void Main()
 	{
-		ManilaMessageBoxHelper.Result result = ManilaMessageBoxHelper.MessageBoxShow(StringDecoder.GetString(-714467204), StringDecoder.GetString(-714467325), StringDecoder.GetString(-714467089), StringDecoder.GetString(-714467099));
-		ManilaMessageBoxHelper.Result choice = result;
+		ManilaMessageBoxHelper.Result choice = ManilaMessageBoxHelper.MessageBoxShow(StringDecoder.GetString(-714467204), StringDecoder.GetString(-714467325), StringDecoder.GetString(-714467089), StringDecoder.GetString(-714467099));
 		// Button1 confirms the reset. Defaults replace the current settings and are saved before
 		// success is reported.
 		if (choice == ManilaMessageBoxHelper.Result.Button1)
