@@ -18,7 +18,7 @@ public sealed class CategoryPickerForm : Form
     private KListControl kListControl1;
     private ManilaHeader headerPanel;
 
-    private int y;
+    private int rowIndex;
 
     public List<string> selectedCategories;
 
@@ -47,7 +47,7 @@ public sealed class CategoryPickerForm : Form
             else
                 CreateCheckbox(category);
 
-        ListItemFactory.AddHeaderItem(string.Empty, kListControl1, y);
+        ListItemFactory.AddHeaderItem(string.Empty, kListControl1, rowIndex);
     }
 
     /// <summary>
@@ -115,7 +115,7 @@ public sealed class CategoryPickerForm : Form
     private ManilaPanelCheckBoxItem CreateCheckbox(string text)
     {
         ManilaPanelCheckBoxItem i = new ManilaPanelCheckBoxItem();
-        i.YIndex = y++;
+        i.YIndex = rowIndex++;
         kListControl1.AddItem(i);
         i.ShowSeparator = true;
         i.SeparatorColor = System.Drawing.Color.White;
