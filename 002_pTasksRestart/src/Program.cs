@@ -12,12 +12,11 @@ namespace pTasks.Restart
         {
             // Spins until four seconds pass so the old instance can close. The Seconds component
             // is enough here because the loop exits at 4, before it could wrap at 60.
-            DateTime d1 = DateTime.Now;
+            DateTime start = DateTime.Now;
             do
             {
-                DateTime d2 = DateTime.Now;
-                TimeSpan ts = d2.Subtract(d1);
-                if (ts.Seconds >= 4)
+                TimeSpan elapsed = DateTime.Now.Subtract(start);
+                if (elapsed.Seconds >= 4)
                 {
                     break;
                 }
