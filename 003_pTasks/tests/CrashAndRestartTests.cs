@@ -38,20 +38,20 @@ public class CrashAndRestartTests
         Fresh.Start(Fresh.NewTask("Buy milk"));
         Settings.SaveSettings();
         string folder = Path.GetDirectoryName(State.PathDirectory);
-        string logs = Path.GetFileName(State.PathDirectory) + StringTable.GetString(843169927) + "*";
-        foreach (string old in Directory.GetFiles(folder, logs))
+        string logPattern = Path.GetFileName(State.PathDirectory) + StringTable.GetString(843169927) + "*";
+        foreach (string old in Directory.GetFiles(folder, logPattern))
             File.Delete(old);
 
         Process program = Process.Start(new ProcessStartInfo("mono", "'" + Path.Combine(State.PathDirectory, "pTasks.exe") + "'") { UseShellExecute = false });
         Stopwatch clock = Stopwatch.StartNew();
-        while (Directory.GetFiles(folder, logs).Length == 0 && !program.HasExited && clock.ElapsedMilliseconds < 30000)
+        while (Directory.GetFiles(folder, logPattern).Length == 0 && !program.HasExited && clock.ElapsedMilliseconds < 30000)
             Thread.Sleep(100);
         bool running = !program.HasExited;
         if (running)
             program.Kill();
 
         Assert.True(running);
-        string log = Directory.GetFiles(folder, logs).Single();
+        string log = Directory.GetFiles(folder, logPattern).Single();
         string text = File.ReadAllText(log);
         File.Delete(log);
         Assert.Contains("TaskListItem.DrawCheckBox", text);

@@ -4,7 +4,7 @@ using Xunit;
 
 public class SettingsTests
 {
-    static readonly string Notice = StringTable.GetString(843172059);
+    static readonly string NoticeButton = StringTable.GetString(843172059);
 
     [Fact]
     public void SavedSettingsLoadBackAndWithoutAFileTheDefaultsApply()
@@ -40,7 +40,7 @@ public class SettingsTests
     public void AFirstStartShowsTwoNoticesAndSavesTheSettings()
     {
         Fresh.Start();
-        Answer.Next(Answer.Press(Notice), Answer.Press(Notice));
+        Answer.Next(Answer.Press(NoticeButton), Answer.Press(NoticeButton));
 
         SettingsMigrator.Migrate();
 
@@ -56,7 +56,7 @@ public class SettingsTests
         State.Settings.ListHeight = 77;
         State.Settings.SettingsVersion = 0.5;
         State.Settings.SettingsWereLoadedFromFile = true;
-        Answer.Next(Answer.Press(Notice), Answer.Press(Notice), Answer.Press(Notice));
+        Answer.Next(Answer.Press(NoticeButton), Answer.Press(NoticeButton), Answer.Press(NoticeButton));
 
         SettingsMigrator.Migrate();
 
@@ -73,7 +73,7 @@ public class SettingsTests
         State.Settings.DisableNotificationsForAweek = true;
         State.Settings.SettingsVersion = 0.75;
         State.Settings.SettingsWereLoadedFromFile = true;
-        Answer.Next(Answer.Press(Notice), Answer.Press(Notice));
+        Answer.Next(Answer.Press(NoticeButton), Answer.Press(NoticeButton));
 
         SettingsMigrator.Migrate();
 
